@@ -1,0 +1,10 @@
+Namespace Schema
+    ''' <summary>
+    ''' Integer-backed kinds of script statement: create, alter or drop.
+    ''' </summary>
+    Public Enum SQLScriptType As Integer
+        Create = 0
+        Alter = 1
+        Drop = 2
+    End Enum
+End Namespace
