@@ -32,10 +32,8 @@ Public Class Configuration
     Public Const CommandTimeoutDefaultValue As Integer = 30
 
     ''' <summary>
-    ''' Built once, when the type is initialized, from the values ServerNameDefaultValue,
-    ''' SAMPLES_DB_NAME and ConnectionTimeoutDefaultValue hold at that moment. Assigning
-    ''' SAMPLES_DB_NAME later does not change this string. ResetDefault writes it into
-    ''' ConnectionString.
+    ''' Built once, when the type is initialized, from ServerNameDefaultValue, SAMPLES_DB_NAME
+    ''' and ConnectionTimeoutDefaultValue. ResetDefault writes it into ConnectionString.
     ''' </summary>
     Public Shared ReadOnly ConnectionStringDefaultValue As String = String.Format("Data Source={0};Initial Catalog={1};Integrated Security=SSPI;Persist Security Info=True;Connect Timeout={2}", ServerNameDefaultValue, SAMPLES_DB_NAME, ConnectionTimeoutDefaultValue)
     ''' <summary>
@@ -77,15 +75,15 @@ Public Class Configuration
     Public Const ISQLFileNameDefaultValue As String = "ISqlw.exe"
     Public Const ISQL2005FileNameDefaultValue As String = "Sqlwb.exe"
 
-    Public Shared TimestampColumnNameDefaultValue As String
+    Public Shared TimestampColumnNameDefaultValue As String = "TimeStamp"
 
-    Public Shared LastModifiedColumnNameDefaultValue As String
+    Public Shared LastModifiedColumnNameDefaultValue As String = "LastModified"
 
-    Public Shared LastReportPathDefaultValue As String
+    Public Shared LastReportPathDefaultValue As String = String.Empty
 
-    Public Shared StandardProcDescriptionRegexDefaultValue As String
+    Public Shared StandardProcDescriptionRegexDefaultValue As String = "/\*[\s\S]*Description:[\s\S]*\*/"
 
-    Public Shared StandardProcDescriptionDefaultValue As String
+    Public Shared StandardProcDescriptionDefaultValue As String = "/*" & vbCrLf & "  Description: " & vbCrLf & "*/"
 
     ''' <summary>
     ''' In-memory map from a server/database name to a formatted refresh time.
@@ -93,15 +91,15 @@ Public Class Configuration
     ''' ServerDatabaseRefreshSchemaTimeCost. GetSchemaDatabaseTime reads only this in-memory
     ''' copy.
     ''' </summary>
-    Private Shared m_schemaDatabaseTimeCostDic As CommonStringDictionary
+    Private Shared m_schemaDatabaseTimeCostDic As New CommonStringDictionary
 
-    Public Shared RuleDefinitionDirectoryDefaultValue As String
+    Public Shared RuleDefinitionDirectoryDefaultValue As String = String.Empty
 
     Public Const AllowSendUsageLogToCYVETODefaultValue As Boolean = True
 
     Public Const DatabaseSelectedDefaultValue As Integer = 0
 
-    Public Shared SampleConnectionStringDefaultValue As String
+    Public Shared SampleConnectionStringDefaultValue As String = String.Format("Data Source={0};Initial Catalog={1};User ID=sa;Password=sa;Connect Timeout={2}", ServerNameDefaultValue, SAMPLES_DB_NAME, ConnectionTimeoutDefaultValue)
 
 
     ''' <summary>
@@ -115,11 +113,11 @@ Public Class Configuration
 
     Public Const IsProvideFeedbackWithSoundDefaultValue As Boolean = True
 
-    Public Shared StoredProcedureSystemPrefixDefaultValue As String
+    Public Shared StoredProcedureSystemPrefixDefaultValue As String = "sp_"
 
-    Public Shared StoredProcedureExcludedPrefixDefaultValue As String
+    Public Shared StoredProcedureExcludedPrefixDefaultValue As String = "dt_"
 
-    Public Shared ExWordsEndWithIdDefaultValue As ArrayList
+    Public Shared ExWordsEndWithIdDefaultValue As New ArrayList
 
     ''' <summary>
     ''' The defaults already carry the percent sign. The ClusteredIndex getters add one to
@@ -156,7 +154,7 @@ Public Class Configuration
     ''' DatabaseName falls back to this field, and ConnectionStringDefaultValue captured its
     ''' value at type initialization.
     ''' </summary>
-    Public Shared SAMPLES_DB_NAME As String
+    Public Const SAMPLES_DB_NAME As String = "SQLAuditorNorthwind"
 
     Public Shared ApplicationAccessFileNames As String()
 
@@ -928,7 +926,7 @@ Public Class Configuration
 
             result = New ConnectionString(conn)
             result.PropertyRemove("Provider")
-            Return result.Value
+            Return result.ConnectionString
 
         End Get
     End Property
