@@ -3,7 +3,7 @@
 ''' state.
 ''' </summary>
 Public Class WebserviceFactory
-	Private Shared WEB_SERVICE_URL As String = "http://services.example:81/UsageTracker/AnalysisService.asmx"
+	Private Shared WEB_SERVICE_URL As String = If(System.Configuration.ConfigurationManager.AppSettings("RuleUsageLoggingServiceUrl"), "http://services.example:81/UsageTracker/AnalysisService.asmx")
 	Private Shared WEB_SERVICE_USER As String = "svc-usage-reporter"
 	Private Shared WEB_SERVICE_USER_PASSWORD As String = "<PASSWORD>"
 	Private Shared WEB_SERVICE_USER_DOMAIN As String = "CORPDOMAIN"
