@@ -219,7 +219,7 @@ Partial Public Class RuleObjectNameInvalidCharacters
                 invalid = Me.FindInvalidCharacter(objSP.Name)
 
                 If invalid <> String.Empty Then
-                    Me.InsertReportRow(objSP.ID, String.Format("{0} - {1}", (EDatabaseObject.StoredProcedure).ToString, objSP.Name), _
+                    Me.InsertReportRow(objSP.ID, String.Format("{0} - {1}", (EDatabaseObject.StroeProcedure).ToString, objSP.Name), _
                                        String.Format(Me.summaryFormat, invalid))
                 End If
             Next
@@ -342,14 +342,14 @@ Partial Public Class RuleObjectNameInvalidCharacters
 
                 If invalid <> String.Empty Then
                     newName = Me.RemoveInvalidCharacter(objSP.Name, invalid)
-                    If dbCYVETO.FindObjectName(EDatabaseObject.StoredProcedure, newName) Then
-                        Me.MakeScript(script, EDatabaseObject.StoredProcedure, _
+                    If dbCYVETO.FindObjectName(EDatabaseObject.StroeProcedure, newName) Then
+                        Me.MakeScript(script, EDatabaseObject.StroeProcedure, _
                                         objSP.Name, newName, False)
                     Else
-                        Me.MakeScript(script, EDatabaseObject.StoredProcedure, _
+                        Me.MakeScript(script, EDatabaseObject.StroeProcedure, _
                                         objSP.Name, newName)
-                        dbCYVETO.AddObjectName(EDatabaseObject.StoredProcedure, newName)
-                        dbCYVETO.RemoveObjectName(EDatabaseObject.StoredProcedure, objSP.Name)
+                        dbCYVETO.AddObjectName(EDatabaseObject.StroeProcedure, newName)
+                        dbCYVETO.RemoveObjectName(EDatabaseObject.StroeProcedure, objSP.Name)
                     End If
 
                 End If
@@ -368,7 +368,7 @@ Partial Public Class RuleObjectNameInvalidCharacters
     ''' </summary>
     Public Overrides Function LoadRuleOptions() As Boolean
         m_ruleOption = New RuleObjectInvalidCharactersOption
-        MyRuleOption.EnumRuleID = ERuleID.RuleObjectInvalidCharacters
+        MyRuleOption.EnumRuleID = ERuleID.RuleObjectNameInvalidCharacters
 
         ' Load options from setting/registry
         MyRuleOption.IsOnlyAlphanumericValid = CBool(RuleOptionsManager.GetRuleOptionString(Me.MyRuleOption.EnumRuleID, _

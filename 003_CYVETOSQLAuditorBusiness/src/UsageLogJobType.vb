@@ -7,5 +7,6 @@ Public Enum UsageLogJobType
 	Logon = 0
 	RefreshSchema = 1
 	Rules = 2
+	None = 3
 
 End Enum

@@ -27,7 +27,7 @@ Public Class UsageLogManager
   End Sub
 
   Public Shared Sub SendUsageLoggingLogon()
-    SendUsageLogging(UsageLogJobType.None, New TimeSpan)
+    SendUsageLogging(UsageLogJobType.Logon, New TimeSpan)
   End Sub
 
   Public Shared Sub SendUsageLoggingSchemaRefresh(ByVal timeTake As TimeSpan)

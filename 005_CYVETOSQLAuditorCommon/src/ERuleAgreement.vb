@@ -17,5 +17,6 @@ Public Enum ERuleAgreement
     Disagree = 1
     TooHardToImplent = 2
     Ignore = 3
+    DefaultDoNotUnderstand = 4
     DontUnderstand = 9
 End Enum

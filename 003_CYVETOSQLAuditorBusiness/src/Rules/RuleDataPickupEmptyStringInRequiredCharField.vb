@@ -61,7 +61,7 @@ Namespace Rules
             ' The header text names which SQL Server tool to use, chosen from the server version
             ' that clsLocalDataHandling reports; the script itself only reads data.
             retVar.AppendHeader(Me.RuleTitle, _
-                String.Format("Note: SQL Auditor only generate SELECT script for you, please use SQL Server {0} to update data.", IIf(clsLocalDataHandling.GetSQLServerVersion() = Microsoft.ApplicationBlocks.Data.SqlHelper.SQLServerVersion.SQL2005, "Management Studio", "Enterprise Manager")), Nothing, True)
+                String.Format("Note: SQL Auditor only generate SELECT script for you, please use SQL Server {0} to update data.", IIf(clsLocalDataHandling.GetSQLServerVersion() = Microsoft.ApplicationBlocks.Data.SqlHelper.SQLServerVersion.v2005, "Management Studio", "Enterprise Manager")), Nothing, True)
 
             Dim tableHandler As viewschemaColumnsDataTable = Me.GetResultTable()
             ' DataTable.Compute sums EmptyNotNULLStringCount over all rows; with no rows the sum

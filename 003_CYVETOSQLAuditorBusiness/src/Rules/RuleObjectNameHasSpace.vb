@@ -132,7 +132,7 @@ Public Class RuleObjectNameHasSpace : Inherits SQLAuditorRuleBase
                             ' cName, so a later row that collapses to the same name is caught
                             ' here. For example, "A B" and "AB " both become "AB", and the second
                             ' one only gets the warning.
-                            If Db.FindObjectName(EDatabaseObject.StoredProcedure, cName) Then
+                            If Db.FindObjectName(EDatabaseObject.StroeProcedure, cName) Then
                                 sb.AppendPrintStatement(String.Format("There is already a {0} named '{2}', please rename '{1}' manually.", type, pName, cName))
                                 Continue For
                             End If
@@ -151,7 +151,7 @@ Public Class RuleObjectNameHasSpace : Inherits SQLAuditorRuleBase
                             sp.Name = pName
 
                             ' add the new name into the object name collection
-                            Db.RenameObjectName(EDatabaseObject.StoredProcedure, pName, cName)
+                            Db.RenameObjectName(EDatabaseObject.StroeProcedure, pName, cName)
 
                         Case "View"
 

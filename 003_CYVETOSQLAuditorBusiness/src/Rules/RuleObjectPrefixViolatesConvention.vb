@@ -223,7 +223,7 @@ section4:
             If FindPrefix(currentStoredProcedure.Name, NamingConventions.StoredProcedureRow.ExcludedPrefixValue) Then Continue For
 
             If Not FindPrefix(currentStoredProcedure.Name, NamingConventions.StoredProcedureRow.PrefixValue) Then
-                message = String.Format(sMessageFormat, EDatabaseObject.StoredProcedure.ToString, currentStoredProcedure.Name, NamingConventions.StoredProcedureRow.PrefixValue)
+                message = String.Format(sMessageFormat, EDatabaseObject.StroeProcedure.ToString, currentStoredProcedure.Name, NamingConventions.StoredProcedureRow.PrefixValue)
                 InsertReportRow(currentStoredProcedure.ID, currentStoredProcedure.Name, message)
             End If
         Next
@@ -675,7 +675,7 @@ section4:
 
                 scriptBuilder.AppendPrintStatement("Renaming stored procedure [" & currentName & "] to [" & newName & "]")
 
-                If db.FindObjectName(EDatabaseObject.StoredProcedure, currentName) Then
+                If db.FindObjectName(EDatabaseObject.StroeProcedure, currentName) Then
                     scriptBuilder.AppendPrintStatement(String.Format("There is already a Table named '{1}', please rename '{0}' manually.", currentName, newName))
                 Else
                     'check the dependence on this stored procedure
@@ -700,7 +700,7 @@ section4:
                     End If
                     currentStoredProcedure.Name = currentName
                     isErrorFound = True
-                    db.RenameObjectName(EDatabaseObject.StoredProcedure, currentName, newName)
+                    db.RenameObjectName(EDatabaseObject.StroeProcedure, currentName, newName)
 
                 End If
 

@@ -120,7 +120,7 @@ Namespace Rules
 
                         ' If the new name is already taken, only a PRINT asking for a manual
                         ' rename is emitted. No DROP or CREATE is written for that procedure.
-                        If CurrentSQLSchemaDatabase.FindObjectName(EDatabaseObject.StoredProcedure, strNewProcName) Then
+                        If CurrentSQLSchemaDatabase.FindObjectName(EDatabaseObject.StroeProcedure, strNewProcName) Then
                             sqlScript.AppendPrintStatement(String.Format("There is already a Stored Procedure named '{1}', please rename '{0}' manually.", CurrentSQLSchemaStoredProcedure.Name, strNewProcName))
                         Else
                             ' The sp_depends call is commented out. The DROP is scripted while the
@@ -137,7 +137,7 @@ Namespace Rules
                             ' The old and new names are passed to the database schema object after
                             ' both statements have been captured and the procedure's own name has
                             ' been restored.
-                            CurrentSQLSchemaDatabase.RenameObjectName(EDatabaseObject.StoredProcedure, strOldProcName, strNewProcName)
+                            CurrentSQLSchemaDatabase.RenameObjectName(EDatabaseObject.StroeProcedure, strOldProcName, strNewProcName)
                         End If
                     End If
                 End If

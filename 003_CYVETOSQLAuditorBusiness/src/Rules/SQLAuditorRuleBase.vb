@@ -508,7 +508,7 @@ Public MustInherit Class SQLAuditorRuleBase
         End Set
     End Property
 
-    Private m_ruleAgreementState As ERuleAgreement = ERuleAgreement.NotVotedYet
+    Private m_ruleAgreementState As ERuleAgreement = ERuleAgreement.Unknown
 
     Public Property RuleAgreementState() As ERuleAgreement
         Get
@@ -524,7 +524,7 @@ Public MustInherit Class SQLAuditorRuleBase
         Get
             ' Returns a fraction, not a percentage: 3 agreements out of 4 votes gives 0.75. It
             ' returns -1 while this rule is still NotVotedYet, and 0 when no votes exist.
-            If RuleAgreementState = ERuleAgreement.NotVotedYet Then Return -1 'Always hidden
+            If RuleAgreementState = ERuleAgreement.Unknown Then Return -1 'Always hidden
             If TotalTimes = 0 Then Return 0 'Prevent Devide by zero
             Return AgreeTimes * 1.0 / TotalTimes
         End Get
@@ -534,7 +534,7 @@ Public MustInherit Class SQLAuditorRuleBase
         Get
             ' The ratio of ImplementTimes to SelectedTimes, with the same -1 and 0 cases as the
             ' agreement figure. For example, 2 implementations out of 8 selections gives 0.25.
-            If RuleAgreementState = ERuleAgreement.NotVotedYet Then Return -1 'Always hidden
+            If RuleAgreementState = ERuleAgreement.Unknown Then Return -1 'Always hidden
             If SelectedTimes = 0 Then Return 0 'Prevent Devide by zero
             Return ImplementTimes * 1.0 / SelectedTimes
         End Get
@@ -550,7 +550,7 @@ Public MustInherit Class SQLAuditorRuleBase
         If contactID > 0 Then
             Dim existingVote As ERuleAgreement = RuleVoteCachedDataBusiness.GetLastVote(RuleIntID, contactID)
 
-            If existingVote = ERuleAgreement.NotVotedYet Then
+            If existingVote = ERuleAgreement.Unknown Then
                 RuleVoteCachedDataBusiness.InsertVote(RuleIntID, contactID, ruleAgreement)
             Else
                 ' Repeating the same vote returns before the state or any counter changes, so it
@@ -564,15 +564,15 @@ Public MustInherit Class SQLAuditorRuleBase
                     ' Removes the earlier vote from its counter before the new one is added below.
                     ' Switching from Agree to Disagree moves AgreeTimes from 5 to 4 and
                     ' DisagreeTimes from 2 to 3.
-                    If existingVote = ERuleAgreement.AgreeWithRule Then
+                    If existingVote = ERuleAgreement.Agree Then
                         AgreeTimes -= 1
-                    ElseIf existingVote = ERuleAgreement.DisagreeWithRule Then
+                    ElseIf existingVote = ERuleAgreement.Disagree Then
                         DisagreeTimes -= 1
-                    ElseIf existingVote = ERuleAgreement.TooHardToImplement Then
+                    ElseIf existingVote = ERuleAgreement.TooHardToImplent Then
                         TooHardToImplementTimes -= 1
-                    ElseIf existingVote = ERuleAgreement.DefaultIgnore Then
+                    ElseIf existingVote = ERuleAgreement.Ignore Then
                         IgnoreTimes -= 1
-                    ElseIf existingVote = ERuleAgreement.DontUnderstandTheRule Then
+                    ElseIf existingVote = ERuleAgreement.DontUnderstand Then
                         DontUnderstandTimes -= 1
                     End If
                     RuleVoteCachedDataBusiness.UpdateVote(RuleIntID, contactID, ruleAgreement)
@@ -585,15 +585,15 @@ Public MustInherit Class SQLAuditorRuleBase
 
         ' NotVotedYet and DefaultDoNotUnderstand match none of these branches, so they set the
         ' state without counting.
-        If ruleAgreement = ERuleAgreement.AgreeWithRule Then
+        If ruleAgreement = ERuleAgreement.Agree Then
             AgreeTimes += 1
-        ElseIf ruleAgreement = ERuleAgreement.DisagreeWithRule Then
+        ElseIf ruleAgreement = ERuleAgreement.Disagree Then
             DisagreeTimes += 1
-        ElseIf ruleAgreement = ERuleAgreement.TooHardToImplement Then
+        ElseIf ruleAgreement = ERuleAgreement.TooHardToImplent Then
             TooHardToImplementTimes += 1
-        ElseIf ruleAgreement = ERuleAgreement.DefaultIgnore Then
+        ElseIf ruleAgreement = ERuleAgreement.Ignore Then
             IgnoreTimes += 1
-        ElseIf ruleAgreement = ERuleAgreement.DontUnderstandTheRule Then
+        ElseIf ruleAgreement = ERuleAgreement.DontUnderstand Then
             DontUnderstandTimes += 1
         End If
 
@@ -699,7 +699,7 @@ Public MustInherit Class SQLAuditorRuleBase
     Protected Function GetSQLScirptBuilder() As SQLScript
         ' Every script builder receives False only when GeneratedResultType is ManualRun. The
         ' default AutoRun passes True.
-        Return New SQLScript(GeneratedResultType <> EGeneratedRuleResult.ManualRun)
+        Return New SQLScript(GeneratedResultType <> EGeneratedRuleResult.Wizard)
     End Function
 
     Public Function GetReportTable() As tblReportDataSet.tblReportDataTable
@@ -720,7 +720,7 @@ Public MustInherit Class SQLAuditorRuleBase
     End Function
 
 #Region " Obsolete Property"
-    Private mGeneratedResultType As EGeneratedRuleResult = EGeneratedRuleResult.AutoRun
+    Private mGeneratedResultType As EGeneratedRuleResult = EGeneratedRuleResult.SQL
     Public Property GeneratedResultType() As EGeneratedRuleResult
         Get
             Return mGeneratedResultType
@@ -744,12 +744,12 @@ Public MustInherit Class SQLAuditorRuleBase
         Get
             ' With AutoRun both flags are True. With ManualRun only IsRunWizard is True. With
             ' ReportOnly both are False.
-            Return Me.GeneratedResultType = EGeneratedRuleResult.AutoRun
+            Return Me.GeneratedResultType = EGeneratedRuleResult.SQL
         End Get
     End Property
     Public ReadOnly Property IsRunWizard() As Boolean
         Get
-            Return Me.GeneratedResultType <> EGeneratedRuleResult.ReportOnly
+            Return Me.GeneratedResultType <> EGeneratedRuleResult.Information
         End Get
     End Property
 

@@ -120,75 +120,75 @@ Partial Public Class SQLAuditorRuleCollection
             ' row is skipped entirely.
             Select Case enumTmpRuleId
                 'Naming rules-------------------------------------------------
-                Case ERuleID.tblNamingObjectPrefixViolatesConvention
+                Case ERuleID.RuleObjectPrefixViolatesConvention
                     sqlAuditorRuleObj = New RuleObjectPrefixViolatesConvention
-                Case ERuleID.tblNamingObjectNameHasSpaces
+                Case ERuleID.RuleObjectNameHasSpace
                     sqlAuditorRuleObj = New RuleObjectNameHasSpace
-                Case ERuleID.tblNamingObjectNameIsReservedWord
+                Case ERuleID.RuleObjectNameIsReservedWord
                     sqlAuditorRuleObj = New RuleObjectNameIsReservedWord
                     ' Partially Transact SQL Rule from V1
-                Case ERuleID.tblTransactSqlImplicitDataTypeConvertion, ERuleID.tblTransactSqlCharcterDataTypeOnlyHasOneSpace, ERuleID.tblTransactSqlImplicitStringToDatetimeConvertion, ERuleID.tblTransactSqlDatatypeNcharOrNvarchar
+                Case ERuleID.RuleDatatypeNcharToChar, ERuleID.RuleDatatypeNvarcharToVarchar, ERuleID.RuleDatatypeNtextToText, ERuleID.RuleDatatypeBitToSmallInt
                     sqlAuditorRuleObj = New RuleDatatypeCheck
-                Case ERuleID.tblConstraintIsDisabled, ERuleID.tblConstraintNotChecking, ERuleID.tblConstraintIsNotTrusted, ERuleID.tblConstraintNameIsDB_AutoName
+                Case ERuleID.RuleBitColumnAllowsNull, ERuleID.RuleCharNoNullAllowEmptyString, ERuleID.RuleCharAllowNullNoEmptyString, ERuleID.RuleCharNoEmptyStringCheckConstraint
                     sqlAuditorRuleObj = New RuleConstraintCheck
-                Case ERuleID.NotSpecified_DatatypeSmallDatetime
+                Case ERuleID.RuleDatatypeDatetimeToSmalldatetime
                     sqlAuditorRuleObj = New RuleDatatypeDatetimeToSmalldatetime
 
-                Case ERuleID.tblDatabaseDesignRowGuidColHasNoIndex
+                Case ERuleID.RuleRowguidColumnHasIndex
                     sqlAuditorRuleObj = New RuleRowguidColumnHasIndex
-                Case ERuleID.tblDatabaseDesignTableMissingClusteredIndex
+                Case ERuleID.RuleTableMissingClusteredIndex
                     sqlAuditorRuleObj = New RuleTableMissingClusteredIndex
-                Case ERuleID.tblDatabaseDesignTableMissingPK
+                Case ERuleID.RuleTableMissingPrimaryKey
                     sqlAuditorRuleObj = New RuleTableMissingPrimaryKey
-                Case ERuleID.tblDatabaseDesignTableMissingTimestamp
+                Case ERuleID.RuleTableMissingTimestamp
                     sqlAuditorRuleObj = New RuleTableMissingTimestamp
-                Case ERuleID.tblDatabaseDesignTableMissingLastModified
+                Case ERuleID.RuleTableMissingLastModified
                     sqlAuditorRuleObj = New RuleTableMissingLastModified
-                Case ERuleID.tblDatabaseDesignTableMissingStdColumns
+                Case ERuleID.RuleTableMissingStandardColumns
                     sqlAuditorRuleObj = New RuleTableMissingStandardColumns
-                Case ERuleID.tblDatabaseDesignRowWontFitOnPage
+                Case ERuleID.RuleRowWontFitOnPage
                     sqlAuditorRuleObj = New RuleRowWontFitOnPage
-                Case ERuleID.tblDatabaseDesignDBObjectNameTooLongOrNotStandard
+                Case ERuleID.RuleTableLongName
                     sqlAuditorRuleObj = New RuleTableLongName
-                Case ERuleID.tblDatabaseDesignFillFactorNotStandard
+                Case ERuleID.RuleFillFactorNotStandard
                     sqlAuditorRuleObj = New RuleFillFactorNotStandard
-                Case ERuleID.tblDatabaseDesignIntPKShouldBeIdentity
+                Case ERuleID.RuleDataTypeIntegerPrimaryKeyToIdentity
                     sqlAuditorRuleObj = New RuleDataTypeIntegerPrimaryKeyToIdentity
-                Case ERuleID.tblDataIntegrityNoIndicesAsRefFKs, ERuleID.tblDataIntegrityNoIndicesAsRefPKs, ERuleID.tblDataIntegrityMissingFK_Keyword, ERuleID.tblDataIntegrityTableRelationshipNoRuleNotForRepl, ERuleID.tblDataIntegrityMissingFK_NotForRepl, ERuleID.tblDataIntegrityMissingFK_Wrong_CheckValue
+                Case ERuleID.RuleRelationMissingOnUpdateCascade, ERuleID.RuleRelationUsingOnUpdateCascade, ERuleID.RuleRelationMissingOnDeleteCascade, ERuleID.RuleRelationUsingOnDeleteCascade, ERuleID.RuleRelationMissingNotForReplication, ERuleID.RuleRelationUsingNotForReplication
                     ' The relationship checker is the only one here that receives the RuleID in
                     ' its constructor, so one class can serve six different IDs.
                     sqlAuditorRuleObj = New RuleRelationshipCheck(tmpDbRule.RuleID)
-                Case ERuleID.tblDataIntegrityReferentialIntegrityViolation
+                Case ERuleID.RuleDataReferentialIntegrityCheck
                     sqlAuditorRuleObj = New RuleDataReferentialIntegrityCheck
-                Case ERuleID.tblDataEmptyLineAtStartOfField
+                Case ERuleID.RuleDataStartsWithEmptyLine
                     sqlAuditorRuleObj = New RuleDataStartsWithEmptyLine
-                Case ERuleID.tblDataSpaceAtStartOfField
+                Case ERuleID.RuleDataStartsWithSpace
                     sqlAuditorRuleObj = New RuleDataStartsWithSpace
-                Case ERuleID.tblDataDateDoesNotMatchPreferredSettings
+                Case ERuleID.RuleDateDataViolatesUserSettings
                     sqlAuditorRuleObj = New RuleDateDataViolatesUserSettings
-                Case ERuleID.tblDataObjectNameDoesNotMatchScript
+                Case ERuleID.RuleObjectNameUnsynchronizedWithScript
                     sqlAuditorRuleObj = New RuleObjectNameUnsynchronizedWithScript
-                Case ERuleID.tblDataObjectIsNotOwnedByDBO
+                Case ERuleID.RuleObjectIsOwnedByDbo
                     sqlAuditorRuleObj = New RuleObjectIsOwnedByDbo
-                Case ERuleID.tblDataMissingOrInvalidDescription
+                Case ERuleID.RuleProcMissingStandardDescription
                     sqlAuditorRuleObj = New RuleProcMissingStandardDescription
-                Case ERuleID.tblDataObjectStartsWithSystemPrefix
+                Case ERuleID.RuleProcStartsWithSystemPrefix
                     sqlAuditorRuleObj = New RuleProcStartsWithSystemPrefix
-                Case ERuleID.tblDataDocumentDBCollationNotSameAsServer
+                Case ERuleID.RuleDbCollationVsServerCollation
                     sqlAuditorRuleObj = New RuleDbCollationVsServerCollation
-                Case ERuleID.tblDataDocumentDBCollationNotSynchronisedWithUDT
+                Case ERuleID.RuleDbCollationVsUserDefinedCollation
                     sqlAuditorRuleObj = New RuleDbCollationVsUserDefinedCollation
-                Case ERuleID.tblDataObjectNameContainsInvalidCharacters
+                Case ERuleID.RuleObjectNameInvalidCharacters
                     sqlAuditorRuleObj = New RuleObjectNameInvalidCharacters
-                Case ERuleID.tblDataPickupEmptyStringInRequiredCharField
+                Case ERuleID.RuleDataPickupEmptyStringInRequiredCharField
                     sqlAuditorRuleObj = New RuleDataPickupEmptyStringInRequiredCharField
-                Case ERuleID.tblDataColumnOnlyConsistOfPK
+                Case ERuleID.RuleColumnConsistentPrimaryKey
                     sqlAuditorRuleObj = New RuleColumnConsistentPrimaryKey
-                Case ERuleID.tblDataColumnPKAsRowGuid
+                Case ERuleID.RuleColumnPrimaryKeyAsRowGuid
                     sqlAuditorRuleObj = New RuleColumnPrimaryKeyAsRowGuid
-                Case ERuleID.tblDataInvalidCharacters
+                Case ERuleID.RuleCheckInvalidCharactersInData
                     sqlAuditorRuleObj = New RuleCheckInvalidCharactersInData
-                Case ERuleID.tblDataImage
+                Case ERuleID.RuleDataImageReplaceWithURL
                     sqlAuditorRuleObj = New RuleDataImageReplaceWithURL
             End Select
             ' set more convenient property. These value can be obtained through original rules collection above
@@ -240,7 +240,7 @@ Partial Public Class SQLAuditorRuleCollection
                 Try
                     sqlAuditorRuleObj.RuleAgreementState = CType(tmpDbRule.RuleUnselectedReasonID, ERuleAgreement)
                 Catch
-                    sqlAuditorRuleObj.RuleAgreementState = ERuleAgreement.NotSet
+                    sqlAuditorRuleObj.RuleAgreementState = ERuleAgreement.InvalidOpinion
                 End Try
 
                 ' A null RecordAffected column is treated as zero records affected.
@@ -395,18 +395,18 @@ Partial Public Class SQLAuditorRuleCollection
                 If numberOfProblems = 0 AndAlso ruleCurr.IsProcessed Then
                     ruleCurr.ImplementTimes = ruleCurr.ImplementTimes + 1
                     ruleCurr.IsImplemented = True
-                    ruleCurr.Status = ERuleStatus.Good
+                    ruleCurr.Status = ERuleStatus.GreenTick
                 Else ' not implemented
                     ruleCurr.IsImplemented = False
-                    ruleCurr.Status = ERuleStatus.Problem
+                    ruleCurr.Status = ERuleStatus.RedCross
                 End If
                 ' Applied before, but currently not selected.
             ElseIf ruleCurr.IsImplemented Then
                 ruleCurr.SelectedTimes = ruleCurr.SelectedTimes + 1
                 ruleCurr.ImplementTimes = ruleCurr.ImplementTimes + 1
-                ruleCurr.Status = ERuleStatus.Good
+                ruleCurr.Status = ERuleStatus.GreenTick
             Else
-                ruleCurr.Status = ERuleStatus.None
+                ruleCurr.Status = ERuleStatus.Disabled
             End If
         Next
     End Sub
@@ -519,19 +519,19 @@ Partial Public Class SQLAuditorRuleCollection
                 If currentRule.Selected Then
                     If currentRule.IsProcessed Then
                         If (currentRule.RuleReportGeneratedResult.RecordsAffected > 0) Then
-                            rowTmp.Status = ERuleStatus.Problem
+                            rowTmp.Status = ERuleStatus.RedCross
                             m_ruleResults.ProblemsNumber += 1
                             rowTmp.Problems = currentRule.RuleReportGeneratedResult.RecordsAffected
                         Else
-                            rowTmp.Status = ERuleStatus.Good
+                            rowTmp.Status = ERuleStatus.GreenTick
                             m_ruleResults.GoodNumber += 1
                         End If
                     Else
-                        rowTmp.Status = ERuleStatus.NotProcessed
+                        rowTmp.Status = ERuleStatus.Skipped
                         m_ruleResults.SkippedNumber += 1
                     End If
                 Else
-                    rowTmp.Status = ERuleStatus.None
+                    rowTmp.Status = ERuleStatus.Disabled
                     m_ruleResults.NotSelectedNumber += 1
                 End If
 

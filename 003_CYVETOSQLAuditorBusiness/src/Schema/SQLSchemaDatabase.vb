@@ -366,7 +366,7 @@ Namespace Schema
                 Return m_tableNameCollection
             ElseIf objType = CYVETO.SQLAuditor.Common.EDatabaseObject.View Then
                 Return m_viewNameCollection
-            ElseIf objType = CYVETO.SQLAuditor.Common.EDatabaseObject.StoredProcedure Then
+            ElseIf objType = CYVETO.SQLAuditor.Common.EDatabaseObject.StroeProcedure Then
                 Return m_storedProcedureNameCollection
             Else
                 Throw New System.NullReferenceException("Unknow Object Type -> Null reference object.")

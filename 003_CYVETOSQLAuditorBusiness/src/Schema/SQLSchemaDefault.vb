@@ -247,7 +247,7 @@ Namespace Schema
         Public Overrides Function Script(ByVal scriptType As SQLScriptType) As String
 
             CheckSchemaLoaded()
-            ' The type set by the loader decides which builder runs. Undefined yields a SQL
+            ' The type set by the loader decides which builder runs. None yields a SQL
             ' comment line instead of a statement.
             Select Case mDefaultType
                 Case SQLSchemaDefaultType.Database
@@ -256,7 +256,7 @@ Namespace Schema
                 Case SQLSchemaDefaultType.Column
                     Return ScriptDefaultForColumn(scriptType)
 
-                Case SQLSchemaDefaultType.Undefined
+                Case SQLSchemaDefaultType.None
                     Return "-- Invalid Default Type"
             End Select
         End Function

@@ -288,7 +288,7 @@ Namespace Schema
 
             ' drop or create
             Select Case scriptType
-                Case SQLScriptType.ForCreate, SQLScriptType.ForAlter
+                Case SQLScriptType.Create, SQLScriptType.Alter
                     ' A primary key is scripted as a table constraint, ALTER TABLE ... ADD
                     ' CONSTRAINT [name] PRIMARY KEY, rather than as a CREATE INDEX statement.
                     If mbolIsPrimaryKey Then
@@ -393,7 +393,7 @@ Namespace Schema
                     sql.AppendNewLine()
                     ' The ON clause is always written, using whatever is in mstrFileGroup.
                     sql.Append(vbTab + "ON [" + mstrFileGroup + "] ")
-                Case SQLScriptType.ForDrop
+                Case SQLScriptType.Drop
                     ' Primary keys and unique indexes are removed with ALTER TABLE ... DROP
                     ' CONSTRAINT; anything else uses DROP INDEX.
                     If mbolIsPrimaryKey Or mbolIsUniqueIndex Then

@@ -6,5 +6,6 @@ Namespace Schema
         Create = 0
         Alter = 1
         Drop = 2
+        Update = 3
     End Enum
 End Namespace
