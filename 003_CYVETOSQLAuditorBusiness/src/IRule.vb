@@ -7,6 +7,8 @@ Imports CYVETO.SQLAuditor.Common
 ''' </summary>
 Public Interface IRule
 
+	Property RuleID() As String
+
 	Sub ScriptHasBeenRun()
 
 	Function IsRefreshRequired() As Boolean

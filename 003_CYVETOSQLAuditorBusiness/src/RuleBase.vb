@@ -37,7 +37,7 @@ Public Class RuleBase
     ''' <summary>
     ''' Category number, stored as given with no range check, so any Integer is accepted.
     ''' </summary>
-    Public Property CategoryID() As Integer
+    Public Overridable Property CategoryID() As Integer
         Get
             Return m_CategoryID
         End Get
@@ -46,7 +46,7 @@ Public Class RuleBase
         End Set
     End Property
 
-    Public Property CategoryName() As String
+    Public Overridable Property CategoryName() As String
         Get
             Return m_CategoryName
         End Get
@@ -55,16 +55,16 @@ Public Class RuleBase
         End Set
     End Property
 
-    Public Property Selected() As Boolean
+    Public Overridable Property Selected() As Boolean
         Get
             Return m_Selected
         End Get
         Set(ByVal Value As Boolean)
-            m_Selected = False
+            m_Selected = Value
         End Set
     End Property
 
-    Public Property IsUnitTest() As Boolean
+    Public Overridable Property IsUnitTest() As Boolean
         Get
             Return m_IsUnitTest
         End Get
@@ -73,7 +73,7 @@ Public Class RuleBase
         End Set
     End Property
 
-    Public Property ReasonURL() As String
+    Public Overridable Property ReasonURL() As String
         Get
             Return m_ReasonURL
         End Get
@@ -83,7 +83,7 @@ Public Class RuleBase
     End Property
 
     ' Get set methods for property RuleID added
-    Public Property RuleID() As String
+    Public Overridable Property RuleID() As String Implements IRule.RuleID
         Get
             Return m_RuleID
         End Get
@@ -93,7 +93,7 @@ Public Class RuleBase
     End Property
 
     ' Get set methods for property RuleTitle added
-    Public Property RuleTitle() As String
+    Public Overridable Property RuleTitle() As String
         Get
             ' Getter and setter both go through m_RuleTile, the only storage for the title.
             Return m_RuleTile
@@ -106,7 +106,7 @@ Public Class RuleBase
     ''' <summary>
     ''' Text describing the script action, stored unchanged; no other member of this class reads it.
     ''' </summary>
-    Public Property ScriptActionDescription() As String
+    Public Overridable Property ScriptActionDescription() As String
         Get
             Return m_ScriptActionDescription
         End Get
@@ -116,7 +116,7 @@ Public Class RuleBase
     End Property
 
     ' Get set methods for property RuleDescription added
-    Public Property RuleDescription() As String
+    Public Overridable Property RuleDescription() As String
         Get
             Return m_RuleDescription
         End Get

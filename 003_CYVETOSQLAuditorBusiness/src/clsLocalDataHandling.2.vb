@@ -11,7 +11,7 @@ Imports CYVETO.SQLAuditor.RAD.Data.tblRuleDataSet
 ''' Every member reads the Access database through gstrCnnStrAccessAuditorData, and each method
 ''' opens and closes its own OleDbConnection, so no connection stays open between calls.
 ''' </summary>
-Public Module clsLocalDataHandling
+Partial Public Module clsLocalDataHandling
 
 #Region " Options "
 

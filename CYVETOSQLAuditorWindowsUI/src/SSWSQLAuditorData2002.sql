@@ -310,6 +310,14 @@ CREATE TABLE [schemaViews] (
   [ViewProblem] TEXT COLLATE NOCASE
 );
 
+CREATE TABLE [tblNamingConvention] (
+  [ObjectType] TEXT COLLATE NOCASE,
+  [PrefixValue] TEXT COLLATE NOCASE,
+  [ExcludedPrefixValue] TEXT COLLATE NOCASE,
+  [PrefixDefaultValue] TEXT COLLATE NOCASE,
+  PRIMARY KEY ([ObjectType])
+);
+
 CREATE TABLE [MSysQueries] (
   [Name] TEXT COLLATE NOCASE PRIMARY KEY,
   [SQLText] TEXT
@@ -430,6 +438,16 @@ INSERT INTO [tblRule] ([RuleID], [Title], [Description], [CategoryID], [HasToBeP
 INSERT INTO [tblRule] ([RuleID], [Title], [Description], [CategoryID], [HasToBeProcessed], [IsEnabled], [SortOrder], [WizardDescription], [HTMLMessageWhyScriptCantAlwaysRun]) VALUES ('RuleColumnPrimaryKeyAsRowGuid', '43. Columns - Consistency for primary keys, check they are RowGuid or Int', 'Columns - Consistency for primary keys, check they are RowGuid or Int', 1, 1, 1, 43, 'Information', '');
 INSERT INTO [tblRule] ([RuleID], [Title], [Description], [CategoryID], [HasToBeProcessed], [IsEnabled], [SortOrder], [WizardDescription], [HTMLMessageWhyScriptCantAlwaysRun]) VALUES ('RuleDataImageReplaceWithURL', '44. Data - Image columns should be replaced with a URL', 'Data - Image columns should be replaced with a URL', 3, 1, 1, 44, 'SQL', '');
 
+INSERT INTO [tblNamingConvention] ([ObjectType], [PrefixValue], [ExcludedPrefixValue], [PrefixDefaultValue]) VALUES ('Table', 'tbl', 'dt,sys', 'tbl');
+INSERT INTO [tblNamingConvention] ([ObjectType], [PrefixValue], [ExcludedPrefixValue], [PrefixDefaultValue]) VALUES ('Trigger', 'trg', NULL, 'trg');
+INSERT INTO [tblNamingConvention] ([ObjectType], [PrefixValue], [ExcludedPrefixValue], [PrefixDefaultValue]) VALUES ('View', 'vw', 'sys', 'vw');
+INSERT INTO [tblNamingConvention] ([ObjectType], [PrefixValue], [ExcludedPrefixValue], [PrefixDefaultValue]) VALUES ('StoredProcedure', 'proc', 'dt_,sp_', 'proc');
+INSERT INTO [tblNamingConvention] ([ObjectType], [PrefixValue], [ExcludedPrefixValue], [PrefixDefaultValue]) VALUES ('ClusteredPrimaryKey', 'PK', NULL, 'PK');
+INSERT INTO [tblNamingConvention] ([ObjectType], [PrefixValue], [ExcludedPrefixValue], [PrefixDefaultValue]) VALUES ('NonClusteredPrimaryKey', 'PK', NULL, 'PK');
+INSERT INTO [tblNamingConvention] ([ObjectType], [PrefixValue], [ExcludedPrefixValue], [PrefixDefaultValue]) VALUES ('ClusteredUniqueIndex', 'IX', NULL, 'IX');
+INSERT INTO [tblNamingConvention] ([ObjectType], [PrefixValue], [ExcludedPrefixValue], [PrefixDefaultValue]) VALUES ('ClusteredNonUniqueIndex', 'IX', NULL, 'IX');
+INSERT INTO [tblNamingConvention] ([ObjectType], [PrefixValue], [ExcludedPrefixValue], [PrefixDefaultValue]) VALUES ('NonClusteredUniqueIndex', 'IX', NULL, 'IX');
+INSERT INTO [tblNamingConvention] ([ObjectType], [PrefixValue], [ExcludedPrefixValue], [PrefixDefaultValue]) VALUES ('NonClusteredIndex', 'IX', NULL, 'IX');
 INSERT INTO [tblOptions] ([optionId], [optionValue]) VALUES ('sendinfotossw', '1');
 INSERT INTO [tblOptionsDataType] ([Name], [DataLength], [Changeable]) VALUES ('bigint', 8, 0);
 INSERT INTO [tblOptionsDataType] ([Name], [DataLength], [Changeable]) VALUES ('binary', 50, 1);

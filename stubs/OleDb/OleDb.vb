@@ -175,6 +175,10 @@ Namespace Global.System.Data.OleDb
             Return Add(New OleDbParameter(name, dataType))
         End Function
 
+        Public Overloads Function Add(ByVal name As String, ByVal value As Object) As OleDbParameter
+            Return Add(New OleDbParameter(name, value))
+        End Function
+
         Public Function AddWithValue(ByVal name As String, ByVal value As Object) As OleDbParameter
             Return Add(New OleDbParameter(name, value))
         End Function

@@ -22,6 +22,10 @@ Namespace Rules
     Public Class RuleConstraintCheck
         Inherits SQLAuditorRuleBase
 
+        Private Const PRIMARYKEY_WARNING As String = "** Columns of a primary key are left out: their constraints cannot change while the key stands."
+        Private Const TEXTCOLUMN_WARNING As String = "** text and ntext columns are left out: SQL Server cannot compare them in a constraint."
+        Private Const FOREIGNKEY_WARNING As String = "** Columns of a foreign key are left out: change them together with the columns they reference."
+
 #Region " Constructors "
 
 #End Region  'Constructors 

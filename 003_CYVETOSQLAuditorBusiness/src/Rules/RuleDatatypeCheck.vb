@@ -472,6 +472,8 @@ Namespace Rules
                 m_DataTypeString = RuleDataTypeCheck_NVarcharToVarchar
             ElseIf currentRuleId = ERuleID.RuleDataTypeNTextToText Then
                 m_DataTypeString = RuleDataTypeCheck_NTextToText
+            ElseIf currentRuleId = ERuleID.RuleDatatypeDatetimeToSmalldatetime Then
+                m_DataTypeString = RuleDataTypeCheck_DatetimeToSmalldatetime
             Else
                 m_DataTypeString = String.Empty
             End If

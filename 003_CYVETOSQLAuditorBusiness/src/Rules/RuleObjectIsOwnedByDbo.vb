@@ -10,6 +10,8 @@ Namespace Rules
 
 Public Class RuleObjectIsOwnedByDbo : Inherits SQLAuditorRuleBase
 
+    Private strPrefixDbo As String
+
     Sub New()
         ' Every owner comparison and the target owner in generated scripts use strPrefixDbo, which
         ' is set to "dbo" here.

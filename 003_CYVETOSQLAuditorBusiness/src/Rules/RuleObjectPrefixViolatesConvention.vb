@@ -21,6 +21,8 @@ Namespace Rules
 Public Class RuleObjectPrefixViolatesConvention
     Inherits SQLAuditorRuleBase
 
+        Private splitChar As String
+
     ''' <summary>
     ''' Empty text, passed as the second header message after WARNING1 when ScriptGenerate writes
     ''' the script header.

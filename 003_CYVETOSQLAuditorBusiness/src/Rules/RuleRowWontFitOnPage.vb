@@ -10,6 +10,9 @@ Public Class RuleRowWontFitOnPage
 
   Inherits SQLAuditor.Business.Rules.SQLAuditorRuleBase
 
+    ''' <summary>The most bytes a row of a SQL Server table can hold.</summary>
+    Private Const SQLSERVER_MAXROWSIZE As Integer = 8060
+
   ''' <summary>
   ''' Maps each oversized table's name to its estimated row size as text; ReportGenerate fills it
   ''' and ScriptGenerate reads it. StringDictionary lower-cases its keys, and Add throws if a name
@@ -270,7 +273,7 @@ Public Class RuleRowWontFitOnPage
       tableName = tableName.Replace("'", "''")
       ' The filter compares the table-name column with the quoted name; the quote doubling above
       ' keeps names such as O'Hara valid in the DataTable expression.
-      Dim sqlWhere As String = String.Format("{0}='{1}'", CYVETO.SQLAuditor.RAD.DatabaseSchema.schemaColumnsTable.TableName.ToString, tableName)
+      Dim sqlWhere As String = String.Format("{0}='{1}'", CYVETO.SQLAuditor.RAD.DatabaseSchema.schemaColumnsTable.ObjectName.ToString, tableName)
 
       ' Select from the DataSet
       ' DataSet.Select(filterExpression, sort) improves performance

@@ -13,6 +13,10 @@ Namespace Rules
 
         Inherits SQLAuditorRuleBase
 
+        Private Const LastModified_COLUMN_NAME_DEFAULT As String = "LastModified"
+        Private Const LastModifiedSCRIPT_MANYTABLES As String = "{0} table(s) had a LastModified column added."
+        Private Const LastModifiedSCRIPT_NOTABLE As String = "No table is missing a LastModified column."
+
 #Region " Member Variables "
 
         ''' <summary>

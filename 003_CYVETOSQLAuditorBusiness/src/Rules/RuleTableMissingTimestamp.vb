@@ -26,6 +26,12 @@ Namespace Rules
 Public Class RuleTableMissingTimestamp
     Inherits SQLAuditorRuleBase
 
+        ''' <summary>The setting that names the timestamp column, and its fallback.</summary>
+        Private Const TIMESTAMP_COLUMN_NAME As String = "TimestampColumnName"
+        Private Shared ReadOnly TIMESTAMP_COLUMN_NAME_DEFAULT As String = Configuration.TimestampColumnNameDefaultValue
+        Private Const TIMESTAMPSCRIPT_MANYTABLES As String = "{0} table(s) had a timestamp column added."
+        Private Const TIMESTAMPSCRIPT_NOTABLE As String = "No table is missing a timestamp column."
+
 #Region " Constructor "
 
     Public Sub New()

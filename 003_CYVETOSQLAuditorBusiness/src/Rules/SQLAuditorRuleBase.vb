@@ -32,6 +32,21 @@ Public MustInherit Class SQLAuditorRuleBase
     Public Sub New()
     End Sub
 
+    ''' <summary>Warnings that the renaming rules put in their script headers.</summary>
+    Protected Shared ReadOnly WARNING1 As String = "** Renaming an object does not rename it inside the views, stored procedures, triggers and functions that use it."
+    Protected Shared ReadOnly WARNING2 As String = "** Check every reference to the renamed objects before you run this script."
+
+    Protected Const RuleTitleConfigureInToolsSuffix As String = "(configure in Tools>Options)"
+
+    ''' <summary>Separator of the option values that a rule keeps as one text.</summary>
+    Protected linkString As String
+
+    ''' <summary>The rule ID as Common's ERuleID; RuleID holds its name.</summary>
+    Public Property EnumRuleId() As ERuleID
+
+    ''' <summary>The outcome of the last run, set by the rule collection.</summary>
+    Public Property Status() As ERuleStatus
+
     '**************************************************************************************************************
     ' BASE ABSTRACT'S VARIABLES
     '**************************************************************************************************************
@@ -51,7 +66,7 @@ Public MustInherit Class SQLAuditorRuleBase
     Private mIsUnitTest As Boolean = False
     Private mblnSelected As Boolean
 
-    Public Property RuleID() As String
+    Public Overrides Property RuleID() As String
         Get
             Return strRuleID
         End Get
@@ -60,7 +75,7 @@ Public MustInherit Class SQLAuditorRuleBase
         End Set
     End Property
 
-    Public Property RuleTitle() As String
+    Public Overrides Property RuleTitle() As String
         Get
             Return mstrRuleTitle
         End Get
@@ -69,7 +84,7 @@ Public MustInherit Class SQLAuditorRuleBase
         End Set
     End Property
 
-    Public Property RuleDescription() As String
+    Public Overrides Property RuleDescription() As String
         Get
             Return mstrRuleDescription
         End Get
@@ -78,7 +93,7 @@ Public MustInherit Class SQLAuditorRuleBase
         End Set
     End Property
 
-    Public Property ScriptActionDescription() As String
+    Public Overrides Property ScriptActionDescription() As String
         Get
             Return mstrScriptActionDescription
         End Get
@@ -87,7 +102,7 @@ Public MustInherit Class SQLAuditorRuleBase
         End Set
     End Property
 
-    Public Property ReasonURL() As String
+    Public Overrides Property ReasonURL() As String
         Get
             Return mstrReasonURL
         End Get
@@ -96,7 +111,7 @@ Public MustInherit Class SQLAuditorRuleBase
         End Set
     End Property
 
-    Public Property CategoryName() As String
+    Public Overrides Property CategoryName() As String
         Get
             Return mstrCategoryName
         End Get
@@ -105,7 +120,7 @@ Public MustInherit Class SQLAuditorRuleBase
         End Set
     End Property
 
-    Public Property CategoryID() As Integer
+    Public Overrides Property CategoryID() As Integer
         Get
             Return mintCategoryID
         End Get
@@ -114,7 +129,7 @@ Public MustInherit Class SQLAuditorRuleBase
         End Set
     End Property
 
-    Public Property IsUnitTest() As Boolean
+    Public Overrides Property IsUnitTest() As Boolean
         Get
             Return mIsUnitTest
         End Get
@@ -123,7 +138,7 @@ Public MustInherit Class SQLAuditorRuleBase
         End Set
     End Property
 
-    Public Property Selected() As Boolean
+    Public Overrides Property Selected() As Boolean
         Get
             Return mblnSelected
         End Get
@@ -386,7 +401,7 @@ Public MustInherit Class SQLAuditorRuleBase
     '**************************************************************************************************************
 #Region "Rule options properties"
 
-    Dim m_ruleOption As RuleOptionBase
+    Protected m_ruleOption As RuleOptionBase
 
     Public ReadOnly Property RuleOption() As RuleOptionBase
         Get

@@ -204,7 +204,7 @@ Namespace Schema
         ''' Builds create, alter or drop text from the stored script; when IsEmptyPrefixTrigger is
         ''' True, the result is a single T-SQL comment line and nothing else.
         ''' </summary>
-        Public Function Script(ByVal scriptType As SQLScriptType) As String
+        Public Overrides Function Script(ByVal scriptType As SQLScriptType) As String
 
             Dim objTriggerScript As System.Text.StringBuilder
 
@@ -245,7 +245,7 @@ Namespace Schema
         ''' UpdateSQLScript ignores the owner and Drop uses only mstrName, so the output equals the
         ''' first overload's.
         ''' </summary>
-        Public Function Script(ByVal scriptType As SQLScriptType, ByVal strOwner As String) As String
+        Public Overloads Function Script(ByVal scriptType As SQLScriptType, ByVal strOwner As String) As String
 
             Dim objTriggerScript As System.Text.StringBuilder
 

@@ -133,7 +133,7 @@ Namespace Schema
         End Function
 
 
-        Public Function Script(ByVal scriptType As SQLScriptType) As String
+        Public Overrides Function Script(ByVal scriptType As SQLScriptType) As String
 
             Dim objViewScript As System.Text.StringBuilder
 
@@ -172,7 +172,7 @@ Namespace Schema
         ''' <summary>
         ''' Create and Alter use the supplied strOwner in place of the view's own owner.
         ''' </summary>
-        Public Function Script(ByVal scriptType As SQLScriptType, ByVal strOwner As String) As String
+        Public Overloads Function Script(ByVal scriptType As SQLScriptType, ByVal strOwner As String) As String
 
             Dim objViewScript As System.Text.StringBuilder
 
