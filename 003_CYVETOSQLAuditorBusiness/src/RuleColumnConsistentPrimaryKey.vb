@@ -151,6 +151,7 @@ Partial Public Class RuleColumnConsistentPrimaryKey
         ' field is then filled from the store, with defaults of _defaultVale_primaryKeySuffix and
         ' True for both flags.
         m_ruleOption = New RuleColumnConsistentPrimaryKeyOption
+        MyRuleOption.EnumRuleID = EnumRuleId
 
         MyRuleOption.OtherSuffix = RuleOptionsManager.GetRuleOptionString(MyRuleOption.EnumRuleID, RuleColumnConsistentPrimaryKey.EOptionField.OtherSuffix, _defaultVale_primaryKeySuffix)
         MyRuleOption.IsTreatAsPrimaryKey = CBool(RuleOptionsManager.GetRuleOptionString(MyRuleOption.EnumRuleID, RuleColumnConsistentPrimaryKey.EOptionField.IsTreatAsPrimaryKey, CStr(True)))

@@ -134,6 +134,7 @@ Partial Public Class RuleColumnPrimaryKeyAsRowGuid
         If MyRuleOption Is Nothing Then
             m_ruleOption = New RulePrimaryKeyColumnsOption
         End If
+        MyRuleOption.EnumRuleID = EnumRuleId
 
         ' The stored text defaults to "Int", the same enum name that SaveRuleOptions writes.
         Dim ruleValueShouldBeDataType As String = RuleOptionsManager.GetRuleOptionString(MyRuleOption.EnumRuleID, RuleColumnPrimaryKeyAsRowGuid.EOptionField.ShouldBeDataType, RulePrimaryKeyColumnsOption.EPrimaryColumnDataType.Int.ToString())

@@ -273,7 +273,7 @@ Partial Public Class RuleObjectNameInvalidCharacters
 #Region " Rename columns "
 
         ' Columns only get PRINT reminders; no rename statement is produced for them.
-        If MyRuleOption.IsTableSelected Then
+        If MyRuleOption.IsColumnSelected Then
             For Each tbl As SQLSchemaTable In dbCYVETO.Tables
                 For Each col As SQLSchemaColumn In tbl.Columns
                     invalid = Me.FindInvalidCharacter(col.Name)

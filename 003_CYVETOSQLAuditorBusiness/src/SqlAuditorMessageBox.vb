@@ -1,18 +1,24 @@
-''' <summary>The program's message boxes, titled with the product name and version.</summary>
+''' <summary>
+''' The program's message boxes, titled with the product name and version. With no window of the
+''' program open (the console start, the tests) there is no one to click: the message goes to the
+''' error stream, and a Yes/No question is answered Yes, to go on.
+''' </summary>
 Public NotInheritable Class SqlAuditorMessageBox
 
-    Private Shared ReadOnly Property Caption() As String
-        Get
-            Return Application.ProductName & " " & New Version(Application.ProductVersion).ToString(2)
-        End Get
-    End Property
+    Private Shared Function Show(ByVal message As String, ByVal buttons As MessageBoxButtons, ByVal icon As MessageBoxIcon) As DialogResult
+        If Application.OpenForms.Count = 0 Then
+            Console.Error.WriteLine(message)
+            Return If(buttons = MessageBoxButtons.YesNo, DialogResult.Yes, DialogResult.OK)
+        End If
+        Return MessageBox.Show(message, Application.ProductName & " " & New Version(Application.ProductVersion).ToString(2), buttons, icon)
+    End Function
 
     Public Shared Sub ShowStop(ByVal message As String)
-        MessageBox.Show(message, Caption, MessageBoxButtons.OK, MessageBoxIcon.Stop)
+        Show(message, MessageBoxButtons.OK, MessageBoxIcon.Stop)
     End Sub
 
     Public Shared Sub ShowError(ByVal message As String)
-        MessageBox.Show(message, Caption, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Show(message, MessageBoxButtons.OK, MessageBoxIcon.Error)
     End Sub
 
     ''' <summary>The message, with the exception's own message below it when showDetail is True.</summary>
@@ -22,11 +28,11 @@ Public NotInheritable Class SqlAuditorMessageBox
     End Sub
 
     Public Shared Function QuestionYesNo(ByVal message As String) As DialogResult
-        Return MessageBox.Show(message, Caption, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+        Return Show(message, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
     End Function
 
     Public Shared Function WaringYesNo(ByVal message As String) As DialogResult
-        Return MessageBox.Show(message, Caption, MessageBoxButtons.YesNo, MessageBoxIcon.Warning)
+        Return Show(message, MessageBoxButtons.YesNo, MessageBoxIcon.Warning)
     End Function
 
 End Class

@@ -76,7 +76,6 @@ Public Class RuleObjectNameIsReservedWordOption
 
     Public Property ExcludedreservedWords() As String
     Public Property CheckFutureKeywords() As Boolean
-    Public Property CheckReservedKeywords() As Boolean
 End Class
 
 Public Class RuleNamingConventionOption

@@ -708,7 +708,7 @@ nextColumn:
                                             'to make checking for constraints easier remove any extra spaces
                                             constraintShorterText = currentConstraint.Text.Replace(" <> ''", "<>''")
                                             'to make checking for constraints easier remove any extra spaces
-                                            constraintShorterText = currentConstraint.Text.Replace("<> ''", "<>''")
+                                            constraintShorterText = constraintShorterText.Replace("<> ''", "<>''")
                                             ' The search is tied to the column's bracketed name
                                             ' directly followed by <>''.
                                             constraintShorterTextPosition = constraintShorterText.IndexOf("[" + currentColumn.Name + "]<>''")

@@ -120,12 +120,11 @@ Public Class RuleObjectIsOwnedByDbo : Inherits SQLAuditorRuleBase
 
         For Each t As SQLSchemaTrigger In db.Triggers
 
-            ' Triggers are picked by a different test than in ReportGenerate. The test is whether
-            ' Name differs from NameInSQLScript, not the trigger's owner.
-            If t.Name <> t.NameInSQLScript Then
+            ' Triggers are picked by their owner, as in ReportGenerate.
+            If t.Owner.ToLower <> strPrefixDbo Then
 
                 sb.AppendComment("Trigger [" & t.Name & "]")
-                sb.AppendPrintStatement(String.Format("Renaming view [{0}].[{1}] to [{2}].[{1}]", t.Owner, t.Name, strPrefixDbo))
+                sb.AppendPrintStatement(String.Format("Renaming trigger [{0}].[{1}] to [{2}].[{1}]", t.Owner, t.Name, strPrefixDbo))
                 sb.Append(t.Script(SQLScriptType.Drop))
                 sb.Append(t.Script(SQLScriptType.Create, strPrefixDbo))
             End If

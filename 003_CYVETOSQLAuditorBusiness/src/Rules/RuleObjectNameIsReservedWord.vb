@@ -33,12 +33,12 @@ Partial Public Class RuleObjectNameIsReservedWord
 
     ''' <summary>
     ''' Report data is produced by running one of two saved queries in the local Access database,
-    ''' chosen by CheckReservedKeywords. The rows are built there rather than in this code.
+    ''' chosen by CheckFutureKeywords. The rows are built there rather than in this code.
     ''' </summary>
     Public Overrides Function ReportGenerate() As Common.ReportGenerateResult
 
         'prepare report data in "Reports" DB
-        If MyRuleOption.CheckReservedKeywords Then
+        If MyRuleOption.CheckFutureKeywords Then
             clsLocalDataHandling.ModifyDataInAccessDB("qryReportRuleObjectNameIsReservedWord", CommandType.StoredProcedure)
 
         Else
@@ -62,10 +62,10 @@ Partial Public Class RuleObjectNameIsReservedWord
         Dim dt As New DataTable("ObjectNames")
         Dim ret As Integer
 
-        If Me.MyRuleOption.CheckReservedKeywords Then
+        If Me.MyRuleOption.CheckFutureKeywords Then
             ret = clsLocalDataHandling.GetTableFromAccessDB(dt, "qryScriptRuleObjectNameIsReservedWord", CommandType.StoredProcedure)
         Else
-            ret = clsLocalDataHandling.GetTableFromAccessDB(dt, "qryReportRuleObjectNameIsReservedKeyWord", CommandType.StoredProcedure)
+            ret = clsLocalDataHandling.GetTableFromAccessDB(dt, "qryScriptRuleObjectNameIsReservedWord", CommandType.StoredProcedure)
         End If
 
         If ret > 0 Then
@@ -164,6 +164,7 @@ Partial Public Class RuleObjectNameIsReservedWord
     Public Overrides Function LoadRuleOptions() As Boolean
         If MyRuleOption Is Nothing Then _
             Me.m_ruleOption = New RuleObjectNameIsReservedWordOption
+        MyRuleOption.EnumRuleID = EnumRuleId
 
         'update rule options
         ' Load options from setting/registry

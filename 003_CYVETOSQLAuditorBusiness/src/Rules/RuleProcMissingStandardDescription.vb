@@ -28,9 +28,9 @@ Namespace Rules
         End Function
 
         Private Sub AddReport(ByVal procID As Integer, ByVal strProcName As String, ByVal strProcScript As String)
-            ' Each single quote becomes two, so "it's" becomes "it''s", and " ..." is appended.
+            ' " ..." is appended; the insert takes the text as a parameter, quotes as they are.
             ' The whole procedure script is passed on; nothing here shortens it.
-            Dim strReportSummary As String = strProcScript.ToString.Replace("'", "''") + " ..."
+            Dim strReportSummary As String = strProcScript.ToString + " ..."
             InsertReportRow(procID.ToString, strProcName, strReportSummary)
         End Sub
 

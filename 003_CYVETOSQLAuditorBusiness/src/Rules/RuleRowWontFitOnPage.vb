@@ -193,7 +193,7 @@ Public Class RuleRowWontFitOnPage
               .Item("CategoryID") = CategoryID
               .Item("Summary") = strMessage
               .Item("RuleID") = strRuleID
-              .BeginEdit()
+              .EndEdit()
             End With
             tbl.Rows.Add(rowReport)
           End If

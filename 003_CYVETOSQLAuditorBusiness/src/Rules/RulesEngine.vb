@@ -267,9 +267,8 @@ Namespace Rules
             Dim strMessage As String = ex.Message
             If (strMessage.ToLower.IndexOf("timeout expired") > -1) Then
                 errorMsg = strMessage & System.Environment.NewLine & "It is recommended that you change the command timeout or the connection timeout to higher value and try to process again." & System.Environment.NewLine & "Do you want to continue this processing?"
-                ' For a timeout the raw message becomes the summary, the timeout tally grows and
-                ' False lets the loop go on to the next rule without asking the user.
-                errorMsg = strMessage
+                ' For a timeout the message and its advice become the summary, the timeout tally
+                ' grows and False lets the loop go on to the next rule without asking the user.
                 gRuleCollection.ProcessingTimeoutRulesNumber += 1
                 Return False
             ElseIf strMessage.ToLower.IndexOf("invalid column name") > -1 OrElse strMessage.ToLower.IndexOf("invalid object name") > -1 Then

@@ -84,9 +84,8 @@ Namespace Schema
 
 					.Name = Convert.ToString(dr.Item("Name"))
 					.Owner = Convert.ToString(dr.Item("Owner"))
-					' For views the embedded name is set equal to Name, so ReplaceObjectName is
-					' given the same name both to find and to write.
-					.NameInSQLScript = .Name
+					' The name that the view's script creates, as for triggers and procedures.
+					.NameInSQLScript = _
 					GetNameFromSQLScript(Convert.ToString(dr.Item("SQLScript")), DatabaseObjectType.View, .Owner)
 					.CreateDate = Convert.ToDateTime(dr.Item("CreateDate"))
 					.IsVerified = Convert.ToBoolean(dr.Item("Verified"))
