@@ -21,6 +21,14 @@ Public Module TestStore
         Return connectionString
     End Function
 
+    ''' <summary>Runs one statement on the store through the Jet stand-in; returns its first value.</summary>
+    Public Function Scalar(ByVal connectionString As String, ByVal sql As String) As Object
+        Using connection As New System.Data.OleDb.OleDbConnection(connectionString)
+            connection.Open()
+            Return New System.Data.OleDb.OleDbCommand(sql, connection).ExecuteScalar()
+        End Using
+    End Function
+
     Public Sub Remove(ByVal connectionString As String)
         Directory.Delete(Path.GetDirectoryName(JetStandIn.JetStore.DataFile(connectionString)), True)
     End Sub

@@ -22,10 +22,7 @@ Public Class RuleCollectionTests
     End Sub
 
     Private Function Scalar(ByVal sql As String) As Object
-        Using connection As New OleDbConnection(m_store)
-            connection.Open()
-            Return New OleDbCommand(sql, connection).ExecuteScalar()
-        End Using
+        Return TestStore.Scalar(m_store, sql)
     End Function
 
     <Test()> _

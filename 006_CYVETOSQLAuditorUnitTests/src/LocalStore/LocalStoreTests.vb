@@ -15,24 +15,19 @@ Public Class LocalStoreTests
 
     ''' <summary>Each test gets a fresh data file, made from the script on first use.</summary>
     <SetUp()> _
-    Public Sub CopyScriptToFreshFolder()
-        m_folder = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(m_folder)
-        File.Copy(Path.Combine(TestContext.CurrentContext.TestDirectory, "SSWSQLAuditorData2002.sql"), Path.Combine(m_folder, "SSWSQLAuditorData2002.sql"))
-        m_connectionString = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & Path.Combine(m_folder, "SSWSQLAuditorData2002.mdb")
+    Public Sub UseFreshStore()
+        m_connectionString = TestStore.Create()
+        m_folder = Path.GetDirectoryName(JetStandIn.JetStore.DataFile(m_connectionString))
         CommonFactory.ConnectionString = m_connectionString
     End Sub
 
     <TearDown()> _
-    Public Sub RemoveFolder()
-        Directory.Delete(m_folder, True)
+    Public Sub RemoveStore()
+        TestStore.Remove(m_connectionString)
     End Sub
 
     Private Function Scalar(ByVal sql As String) As Object
-        Using connection As New OleDbConnection(m_connectionString)
-            connection.Open()
-            Return New OleDbCommand(sql, connection).ExecuteScalar()
-        End Using
+        Return TestStore.Scalar(m_connectionString, sql)
     End Function
 
     <Test()> _
