@@ -146,6 +146,7 @@ Friend Class MS_SQL_2000
             SQLServer.DisConnect()
             SQLServer.Close()
         End Try
+        Return DatabaseExist
 
     End Function
 

@@ -71,9 +71,8 @@ Friend Class MS_SQL_7
     End Function
 
     ''' <summary>
-    ''' Every Dependants row stores its ObjectType through this function. Whatever the Select Case
-    ''' puts into TmpType, the value returned is the ObjectType argument as passed in; for example,
-    ''' 256 in gives 256 out.
+    ''' Every Dependants row stores its ObjectType through this function: the code the Select Case
+    ''' maps it to, or 99 for one it does not list; for example, 256 in gives 2 out.
     ''' </summary>
     Friend Function ConvertObjectType(ByVal ObjectType As Long) As Long
         ' TmpType keeps 99 for any code that the Select Case does not list.
@@ -98,7 +97,7 @@ Friend Class MS_SQL_7
             Case 4096
                 TmpType = 8
         End Select
-        Return ObjectType
+        Return TmpType
     End Function
 
     ''' <summary>

@@ -10,12 +10,12 @@ Imports CYVETO.SQLAuditor.Common
 ''' SQL-DMO only to read the level, closes that connection and hands the dataset to MS_SQL_7 or
 ''' MS_SQL_2000. MSSQL.HasCanceled is polled between steps, and any cancel yields Nothing.
 ''' </summary>
-Friend Class Z_1
+Public Class Z_1
 
     ''' <summary>
     ''' Standard dataset builder for uses outside Scribe
     ''' </summary>
-    Friend Function BuildDataSet(ByVal DatabaseServerName As String, ByVal DatabaseName As String, ByVal UserID As String, ByVal Password As String, ByVal integratedSecurity As String) As System.Data.DataSet
+    Public Function BuildDataSet(ByVal DatabaseServerName As String, ByVal DatabaseName As String, ByVal UserID As String, ByVal Password As String, ByVal integratedSecurity As String) As System.Data.DataSet
         ' Create a dataset of all that is needed to script out the database in the future.
         Return BuildDataSet(DatabaseServerName, DatabaseName, UserID, Password, integratedSecurity, True)
     End Function
@@ -26,7 +26,7 @@ Friend Class Z_1
     ''' filled. With NeedTestSQLDMO False the caller vouches for SQL-DMO, and a missing
     ''' component shows up only when Process_DataBase creates its SQLDMO.SQLServer object.
     ''' </summary>
-    Friend Function BuildDataSet(ByVal DatabaseServerName As String, ByVal DatabaseName As String, ByVal UserID As String, ByVal Password As String, ByVal integratedSecurity As String, ByVal NeedTestSQLDMO As Boolean) As System.Data.DataSet
+    Public Function BuildDataSet(ByVal DatabaseServerName As String, ByVal DatabaseName As String, ByVal UserID As String, ByVal Password As String, ByVal integratedSecurity As String, ByVal NeedTestSQLDMO As Boolean) As System.Data.DataSet
         ' Create a dataset of all that is needed to script out the database in the future.
 
         Dim Si As Boolean

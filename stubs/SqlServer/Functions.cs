@@ -105,6 +105,7 @@ namespace SqlServerStandIn
                     case "servername": case "machinename": return Settings.ServerName;
                     case "edition": return "Developer Edition";
                     case "productlevel": return "SP4";
+                    case "instancedefaultdatapath": return System.IO.Path.GetFullPath(Settings.DataFolder);
                     default: return DBNull.Value;
                 }
             }
