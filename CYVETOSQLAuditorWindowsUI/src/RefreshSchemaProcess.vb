@@ -1,0 +1,60 @@
+Imports CYVETO.SQLAuditor.Business
+Imports CYVETO.SQLAuditor.Business.Rules
+Imports CYVETO.SQLAuditor.Business.Schema
+Imports CYVETO.SQLAuditor.Common
+Imports Microsoft.ApplicationBlocks.ExceptionManagement
+Imports TELVIRIX.Scribe.Builder
+
+''' <summary>The schema refresh of the working database and the processing of the selected rules.</summary>
+Public Class RefreshSchemaProcess
+
+    ''' <summary>
+    ''' Refreshes the schema cache when asked (otherwise works on the cache as it stands), then
+    ''' processes the selected rules: Yes when both succeed, No when processing stopped, Abort on
+    ''' a failure.
+    ''' </summary>
+    Public Shared Function RefreshSchemaAndProcessRuleForUnitTest(ByVal refresh As Boolean, ByVal isUnitTest As Boolean) As DialogResult
+        Try
+            If refresh Then
+                RefreshSchema()
+            Else
+                SQLServerCurr = New SQLSchemaServer(gstrCnnStrAccessAuditorData)
+            End If
+            Return If(New RulesEngine().ProcessRules(isUnitTest), DialogResult.Yes, DialogResult.No)
+        Catch ex As Exception
+            ExceptionManager.Publish(ex)
+            Return DialogResult.Abort
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Builds the DataSet of the working database's objects over SQL-DMO, saves it to the schema
+    ''' cache of the local data store, fills the tables it does not hold (schemaServer, schemaKeys,
+    ''' schemaDatabases) from the T-SQL of tblRuleSQL, marks the database current and loads the
+    ''' cache as SQLServerCurr.
+    ''' </summary>
+    Public Shared Sub RefreshSchema()
+        Dim started As DateTime = DateTime.Now
+        Dim connection As New ConnectionString(WorkingDatabaseSettings.CnnString)
+        Dim server As String = connection.PropertyValue("Data Source", Configuration.ServerNameDefaultValue)
+
+        MSSQL.HasCanceled = False
+        Dim schema As DataSet = New Z_1().BuildDataSet(server, WorkingDatabaseSettings.DatabaseName, _
+            connection.PropertyValue("User ID", String.Empty), connection.PropertyValue("Password", String.Empty), _
+            connection.PropertyValue("Integrated Security", String.Empty))
+        If schema Is Nothing Then Throw New ApplicationException("The schema refresh was cancelled.")
+
+        clsLocalDataHandling.SchemaSaveToAccessDatabase(schema)
+        clsLocalDataHandling.PopulateSchemaTable("schemaServer", "SchemaServer", SQLSchemaServer.SERVERVERSIONALL, True)
+        clsLocalDataHandling.PopulateSchemaTable("schemaKeys", "SchemaKeys", SQLSchemaServer.SERVERVERSIONALL, True)
+        clsLocalDataHandling.PopulateSchemaTable("schemaDatabases", "SchemaDatabases", SQLSchemaServer.SERVERVERSIONALL, True)
+        Dim elapsed As TimeSpan = DateTime.Now - started
+        clsLocalDataHandling.SchemaDatabasesTimeUpdate(schema.Tables("Databases"), elapsed)
+        SQLServerCurr = New SQLSchemaServer(gstrCnnStrAccessAuditorData)
+
+        Configuration.SetSchemaDatabaseTime(WorkingDatabaseSettings.ServerName & "." & WorkingDatabaseSettings.DatabaseName, elapsed)
+        If Configuration.IsSampleDatabaseSelected Then Configuration.HasRefreshSchemaForSampleDatabase = True
+        UsageLogManager.SendUsageLoggingSchemaRefresh(elapsed)
+    End Sub
+
+End Class
