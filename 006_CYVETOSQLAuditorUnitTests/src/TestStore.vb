@@ -1,5 +1,32 @@
 Imports System.IO
 Imports NUnit.Framework
+Imports CYVETO.SQLAuditor.Business
+
+''' <summary>
+''' Starts the program for the tests as its Sub Main does: the local data store (one for the
+''' whole run), the licence check, the sample database selected and its schema refreshed.
+''' </summary>
+<SetUpFixture()> _
+Public Class ProgramStart
+
+    Public Shared SharedStore As String
+
+    <OneTimeSetUp()> _
+    Public Sub Start()
+        SharedStore = TestStore.Create()
+        TestStore.Restore()
+        ' The program checks the licence on its own thread, whose principal is the Windows user's.
+        System.Threading.Thread.CurrentPrincipal = New System.Security.Principal.WindowsPrincipal(System.Security.Principal.WindowsIdentity.GetCurrent())
+        Assert.IsTrue(CheckRego(False), "The licence check stopped the start.")
+        WindowsUI.RefreshSchemaProcess.RefreshSchema()
+    End Sub
+
+    <OneTimeTearDown()> _
+    Public Sub [Stop]()
+        Directory.Delete(Path.GetDirectoryName(JetStandIn.JetStore.DataFile(SharedStore)), True)
+    End Sub
+
+End Class
 
 ''' <summary>A fresh local data store for a test, made from the shipped script, and the program pointed at it.</summary>
 Public Module TestStore
@@ -12,12 +39,11 @@ Public Module TestStore
         Return "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & Path.Combine(folder, "SSWSQLAuditorData2002.mdb")
     End Function
 
-    ''' <summary>Makes a store and points the program's local-data connection and rule collection at it.</summary>
+    ''' <summary>Makes a store and points the program's local data, its rules and its schema cache at it.</summary>
     Public Function Use() As String
         Dim connectionString As String = Create()
-        CYVETO.SQLAuditor.Common.Configuration.CnnStringForSSWSQLAuditorData2002 = connectionString
-        CYVETO.SQLAuditor.Business.basCYVETOGeneral.gstrCnnStrAccessAuditorData = connectionString
-        CYVETO.SQLAuditor.Business.basCYVETOGeneral.gRuleCollection = New CYVETO.SQLAuditor.Business.Rules.SQLAuditorRuleCollection
+        WindowsUI.Program.UseLocalDataStore(JetStandIn.JetStore.DataFile(connectionString))
+        SQLServerCurr = New Schema.SQLSchemaServer(connectionString)
         Return connectionString
     End Function
 
@@ -29,8 +55,16 @@ Public Module TestStore
         End Using
     End Function
 
+    ''' <summary>Removes a test's store and points the program back at the run's store and the sample database.</summary>
     Public Sub Remove(ByVal connectionString As String)
         Directory.Delete(Path.GetDirectoryName(JetStandIn.JetStore.DataFile(connectionString)), True)
+        Restore()
+    End Sub
+
+    Public Sub Restore()
+        WindowsUI.Program.UseLocalDataStore(JetStandIn.JetStore.DataFile(ProgramStart.SharedStore))
+        SQLServerCurr = New Schema.SQLSchemaServer(ProgramStart.SharedStore)
+        WindowsUI.Program.SelectDatabase(Nothing)
     End Sub
 
 End Module

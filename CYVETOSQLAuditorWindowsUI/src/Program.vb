@@ -14,12 +14,20 @@ Public Module Program
 
     Public Const ScriptFileName As String = "SQLAuditorFixScripts.sql"
 
+    ''' <summary>The connection string of the sample database, from the settings.</summary>
+    Private ReadOnly SampleDatabaseConnectionString As String = System.Configuration.ConfigurationManager.AppSettings("SampleDatabaseConnectionString")
+
     Public Function Main(ByVal args As String()) As Integer
         UseLocalDataStore(Path.Combine(Application.StartupPath, System.Configuration.ConfigurationManager.AppSettings("AuditorDataFile")))
         If Not CheckRego(False) Then Return 2
 
         SelectDatabase(If(args.Length > 0, args(0), Nothing))
-        Console.WriteLine("Auditing {0} on {1}", WorkingDatabaseSettings.DatabaseName, WorkingDatabaseSettings.ServerName)
+        Try
+            Console.WriteLine("Auditing {0} on {1}", WorkingDatabaseSettings.DatabaseName, WorkingDatabaseSettings.ServerName)
+        Catch ex As SqlClient.SqlException
+            Console.Error.WriteLine(ex.Message)
+            Return 1
+        End Try
         If RefreshSchemaProcess.RefreshSchemaAndProcessRuleForUnitTest(True, False) <> DialogResult.Yes Then Return 1
 
         Using scripts As New StreamWriter(ScriptFileName)
@@ -52,7 +60,7 @@ Public Module Program
     ''' <summary>Selects the database of the connection string, or the sample database without one.</summary>
     Public Sub SelectDatabase(ByVal connectionString As String)
         If String.IsNullOrEmpty(connectionString) Then
-            Configuration.SampleDatabaseConnectionString = System.Configuration.ConfigurationManager.AppSettings("SampleDatabaseConnectionString")
+            Configuration.SampleDatabaseConnectionString = SampleDatabaseConnectionString
             Configuration.IsSampleDatabaseSelected = True
         Else
             Configuration.ConnectionString = connectionString

@@ -5,6 +5,11 @@ Namespace Functional
 <TestFixture()> _
 Public Class CommonRulesTests
 
+    <TearDown()> _
+    Public Sub RestoreTheProgramSettings()
+        TestStore.Restore()
+    End Sub
+
     <Test()> _
     Public Sub GettersFallBackWhenNothingUsableIsStored()
         Configuration.Write(EConfigurationFields.ConnectionTimeout.ToString(), "abc")

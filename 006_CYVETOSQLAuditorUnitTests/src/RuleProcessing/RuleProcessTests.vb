@@ -51,10 +51,10 @@ Public Class RuleProcessTests
 
         Dim rule As SQLAuditorRuleBase
         For Each rule In ruleCollection
-            ' A fix script runs only for a rule that has executed and is marked to run its script.
+            ' A fix script runs only for a rule that found problems and is marked to run its script.
             ' The rule must also not need a schema refresh before generating the script, and its
             ' explanation of why the script can't always run must be blank.
-            If rule.Status = ERuleStatus.Executed AndAlso rule.IsRunScript AndAlso _
+            If rule.Status = ERuleStatus.RedCross AndAlso rule.IsRunScript AndAlso _
             Not rule.NeedToRefreshSchemaBeforeGenerateScript AndAlso _
             rule.HTMLMessageWhyScriptCantAlwaysRun.Trim() = String.Empty Then
 
