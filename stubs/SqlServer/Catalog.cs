@@ -237,7 +237,6 @@ namespace SqlServerStandIn
             int checks = 0;
             foreach (string element in SplitTopLevel(body))
             {
-                Match named = Regex.Match(element, @"\bCONSTRAINT\s+" + Name + @"\s+(PRIMARY\s+KEY|FOREIGN\s+KEY|UNIQUE|CHECK|DEFAULT|REFERENCES)", RegexOptions.IgnoreCase);
                 string columnName = null;
                 Match first = Regex.Match(element, @"^\s*" + Name);
                 if (first.Success && !Regex.IsMatch(element, @"^\s*(CONSTRAINT|PRIMARY|FOREIGN|UNIQUE|CHECK)\b", RegexOptions.IgnoreCase)) columnName = Unquote(first, 1);

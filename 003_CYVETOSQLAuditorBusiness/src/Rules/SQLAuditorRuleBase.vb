@@ -538,7 +538,7 @@ Public MustInherit Class SQLAuditorRuleBase
     Public ReadOnly Property RuleAgreementPercent() As Double
         Get
             ' Returns a fraction, not a percentage: 3 agreements out of 4 votes gives 0.75. It
-            ' returns -1 while this rule is still NotVotedYet, and 0 when no votes exist.
+            ' returns -1 while this rule is still Unknown (not voted yet), and 0 when no votes exist.
             If RuleAgreementState = ERuleAgreement.Unknown Then Return -1 'Always hidden
             If TotalTimes = 0 Then Return 0 'Prevent Devide by zero
             Return AgreeTimes * 1.0 / TotalTimes
@@ -598,7 +598,7 @@ Public MustInherit Class SQLAuditorRuleBase
         ' there is no duplicate check, so every call adds one to a counter.
         RuleAgreementState = ruleAgreement
 
-        ' NotVotedYet and DefaultDoNotUnderstand match none of these branches, so they set the
+        ' Unknown and DefaultDoNotUnderstand match none of these branches, so they set the
         ' state without counting.
         If ruleAgreement = ERuleAgreement.Agree Then
             AgreeTimes += 1
@@ -712,8 +712,8 @@ Public MustInherit Class SQLAuditorRuleBase
     '**************************************************************************************************************
 
     Protected Function GetSQLScirptBuilder() As SQLScript
-        ' Every script builder receives False only when GeneratedResultType is ManualRun. The
-        ' default AutoRun passes True.
+        ' Every script builder receives False only when GeneratedResultType is Wizard. The
+        ' default SQL passes True.
         Return New SQLScript(GeneratedResultType <> EGeneratedRuleResult.Wizard)
     End Function
 
@@ -757,8 +757,8 @@ Public MustInherit Class SQLAuditorRuleBase
 
     Public ReadOnly Property IsRunScript() As Boolean
         Get
-            ' With AutoRun both flags are True. With ManualRun only IsRunWizard is True. With
-            ' ReportOnly both are False.
+            ' With SQL both flags are True. With Wizard only IsRunWizard is True. With
+            ' Information both are False.
             Return Me.GeneratedResultType = EGeneratedRuleResult.SQL
         End Get
     End Property

@@ -512,9 +512,9 @@ Partial Public Class SQLAuditorRuleCollection
                 rowTmp.CurrentSelected = currentRule.Selected
                 rowTmp.IsProcessed = currentRule.IsProcessed
                 rowTmp.Problems = 0
-                ' Status is chosen as follows: unselected gives None, selected but not processed
-                ' gives NotProcessed, processed with more than zero records gives Problem, and
-                ' otherwise Good. For example, a processed rule with 4 records gets Problem,
+                ' Status is chosen as follows: unselected gives Disabled, selected but not processed
+                ' gives Skipped, processed with more than zero records gives RedCross, and
+                ' otherwise GreenTick. For example, a processed rule with 4 records gets RedCross,
                 ' Problems set to 4, and adds 1 to ProblemsNumber.
                 If currentRule.Selected Then
                     If currentRule.IsProcessed Then
