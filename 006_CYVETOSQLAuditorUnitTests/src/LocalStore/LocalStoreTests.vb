@@ -1,49 +1,45 @@
 Imports System.Data
-Imports System.Data.OleDb
 Imports System.IO
 Imports NUnit.Framework
+Imports CYVETO.SQLAuditor.Business
 Imports CYVETO.SQLAuditor.RAD.BusinessService
-Imports CYVETO.SQLAuditor.RAD.Common
 Imports CYVETO.SQLAuditor.RAD.Data
 
 Namespace LocalStore
+''' <summary>The local data store as the program reaches it: OleDb through the Jet stand-in, and the RAD services.</summary>
 <TestFixture()> _
 Public Class LocalStoreTests
 
-    Private m_folder As String
-    Private m_connectionString As String
+    Private m_store As String
 
-    ''' <summary>Each test gets a fresh data file, made from the script on first use.</summary>
     <SetUp()> _
     Public Sub UseFreshStore()
-        m_connectionString = TestStore.Create()
-        m_folder = Path.GetDirectoryName(JetStandIn.JetStore.DataFile(m_connectionString))
-        CommonFactory.ConnectionString = m_connectionString
+        m_store = TestStore.Use()
     End Sub
 
     <TearDown()> _
     Public Sub RemoveStore()
-        TestStore.Remove(m_connectionString)
+        TestStore.Remove(m_store)
     End Sub
-
-    Private Function Scalar(ByVal sql As String) As Object
-        Return TestStore.Scalar(m_connectionString, sql)
-    End Function
 
     <Test()> _
     Public Sub StoreIsCreatedFromTheScriptOnAFreshPath()
-        Assert.IsFalse(File.Exists(Path.Combine(m_folder, "SSWSQLAuditorData2002.mdb")))
-        Assert.AreEqual(44, CInt(Scalar("SELECT COUNT(*) FROM tblRule WHERE IsEnabled=True")))
-        Assert.IsTrue(File.Exists(Path.Combine(m_folder, "SSWSQLAuditorData2002.mdb")))
-        ' Jet compares text regardless of case.
-        Assert.AreEqual("1", Scalar("SELECT optionValue FROM tblOptions WHERE optionId='SENDINFOTOSSW'"))
+        Dim store As String = TestStore.Create()
+        Try
+            Dim dataFile As String = JetStandIn.JetStore.DataFile(store)
+            Assert.IsFalse(File.Exists(dataFile))
+            Assert.AreEqual(44, CInt(TestStore.Scalar(store, "SELECT COUNT(*) FROM tblRule WHERE IsEnabled=True")))
+            Assert.IsTrue(File.Exists(dataFile))
+        Finally
+            Directory.Delete(Path.GetDirectoryName(JetStandIn.JetStore.DataFile(store)), True)
+        End Try
     End Sub
 
     <Test()> _
-    Public Sub MissingStoreAndBadStatementRaiseOleDbException()
-        Dim connection As New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & Path.Combine(m_folder, "none.mdb"))
-        Assert.Throws(Of OleDbException)(Sub() connection.Open())
-        Assert.Throws(Of OleDbException)(Sub() Scalar("SELECT Nothing FROM tblRule"))
+    Public Sub OptionIsWrittenAndReadBackAndAFailingStatementGivesNothing()
+        Assert.IsTrue(clsLocalDataHandling.UpdatedAllowSendInfoToCYVETO(False))
+        Assert.IsFalse(clsLocalDataHandling.GetAllowSendInfoToCYVETO())
+        Assert.IsNull(clsLocalDataHandling.ExecuteScalar("SELECT Nothing FROM tblRule"))
     End Sub
 
     <Test()> _
@@ -55,44 +51,32 @@ Public Class LocalStoreTests
 
     <Test()> _
     Public Sub SavedQueryBindsItsParametersByPosition()
-        Using connection As New OleDbConnection(m_connectionString)
-            connection.Open()
-            Dim insert As New OleDbCommand("gp_tblReport_Insert", connection)
-            insert.CommandType = CommandType.StoredProcedure
-            For Each value As Object In New Object() {0, 12, "Orders", 1, "summary", "RuleTableMissingPrimaryKey", "dbo", "Orders"}
-                insert.Parameters.Add(New OleDbParameter("Expr", value))
-            Next
-            Assert.AreEqual(1, insert.ExecuteNonQuery())
-        End Using
+        Assert.IsTrue(clsLocalDataHandling.InsertReportNewRecord(New Object() {12, "Orders", 1, "it's missing", "RuleTableMissingPrimaryKey", "dbo", "Orders"}))
+
         Dim reports As New tblReportDataSet
         Assert.AreEqual(1, New tblReportService().GetByRuleID(reports, "RuleTableMissingPrimaryKey"))
         Dim report As tblReportDataSet.tblReportRow = reports.tblReport(0)
         Assert.AreEqual(12, report.ObjectID)
         Assert.AreEqual("Orders", report.Name)
+        Assert.AreEqual("it's missing", report.Summary)
         Assert.AreEqual("dbo", report.ParentName)
         Assert.AreEqual(0, New tblReportService().GetByRuleID(New tblReportDataSet, "RuleTableMissingTimestamp"))
     End Sub
 
     <Test()> _
-    Public Sub CommandBuilderInsertsAndUpdatesByKey()
-        Using connection As New OleDbConnection(m_connectionString)
-            Dim adapter As New OleDbDataAdapter("SELECT * FROM [schemaDatabases]", connection)
-            adapter.MissingSchemaAction = MissingSchemaAction.AddWithKey
-            Dim builder As New OleDbCommandBuilder(adapter)
-            Dim table As New DataTable
-            adapter.Fill(table)
-            table.Rows.Add("srv", "Northwind", "80", "SQL_Latin1_General_CP1_CI_AS", False, DBNull.Value, 0, 0)
-            adapter.InsertCommand = builder.GetInsertCommand()
-            adapter.Update(table)
+    Public Sub CommandBuilderUpdatesTheDatabaseTimes()
+        Dim databases As New DataTable("Databases")
+        databases.Columns.Add("DatabaseName")
+        databases.Rows.Add("Northwind")
+        WorkingDatabaseSettings.CnnString = CYVETO.SQLAuditor.Common.Configuration.SampleConnectionStringDefaultValue
+        ' The refresh fills schemaDatabases from the server first; the times update finds the row.
+        TestStore.Scalar(m_store, "INSERT INTO schemaDatabases (DatabaseServer, DatabaseName, DatabaseCurrent) VALUES ('SQLAUDITOR', 'Northwind', False)")
 
-            table = New DataTable
-            adapter.Fill(table)
-            Dim row As DataRow = table.Rows.Find(New Object() {"SRV", "northwind"})
-            row("DatabaseCurrent") = True
-            adapter.UpdateCommand = builder.GetUpdateCommand()
-            Assert.AreEqual(1, adapter.Update(table))
-        End Using
-        Assert.AreEqual(1, CInt(Scalar("SELECT COUNT(*) FROM schemaDatabases WHERE DatabaseCurrent = True")))
+        clsLocalDataHandling.SchemaDatabasesTimeUpdate(databases, TimeSpan.FromSeconds(10))
+        clsLocalDataHandling.SchemaDatabasesTimeUpdate(databases, TimeSpan.FromSeconds(20))
+
+        Assert.AreEqual(2, CInt(TestStore.Scalar(m_store, "SELECT TimesProcessed FROM schemaDatabases WHERE DatabaseName = 'NORTHWIND' AND DatabaseCurrent = True")))
+        Assert.AreEqual(15, CInt(TestStore.Scalar(m_store, "SELECT SecondsAverage FROM schemaDatabases WHERE DatabaseName = 'Northwind'")))
     End Sub
 
 End Class
