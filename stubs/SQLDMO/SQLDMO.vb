@@ -199,14 +199,22 @@ Namespace SQLDMO
     Public Class Database
         Inherits NamedObject
 
-        Protected ReadOnly m_tables As New List(Of Object)
-        Protected ReadOnly m_views As New List(Of Object)
+        Private ReadOnly m_file As String
+        Private m_tables As List(Of Object)
+        Private m_views As List(Of Object)
 
-        ''' <summary>Reads the objects of a database file once, when the database is first reached.</summary>
         Friend Sub New(ByVal file As String)
+            m_file = file
             Name = Path.GetFileNameWithoutExtension(file)
-            Dim created As String = System.IO.File.GetCreationTime(file).ToString("yyyy-MM-dd HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
-            Using connection As New SqliteConnection("Data Source=" & file)
+        End Sub
+
+        ''' <summary>Reads the objects of the database file once, when its tables or views are first asked for.</summary>
+        Private Sub Load()
+            If m_tables IsNot Nothing Then Return
+            m_tables = New List(Of Object)
+            m_views = New List(Of Object)
+            Dim created As String = System.IO.File.GetCreationTime(m_file).ToString("yyyy-MM-dd HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
+            Using connection As New SqliteConnection("Data Source=" & m_file)
                 connection.Open()
                 Dim objects As List(Of CatalogObject) = Catalog.Read(connection)
                 For Each o As CatalogObject In objects
@@ -224,12 +232,14 @@ Namespace SQLDMO
 
         Public ReadOnly Property Tables() As SQLObjectList
             Get
+                Load()
                 Return New SQLObjectList(m_tables)
             End Get
         End Property
 
         Public ReadOnly Property Views() As SQLObjectList
             Get
+                Load()
                 Return New SQLObjectList(m_views)
             End Get
         End Property

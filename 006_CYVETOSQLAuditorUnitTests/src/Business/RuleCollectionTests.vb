@@ -1,5 +1,4 @@
 Imports System.Data
-Imports System.Data.OleDb
 Imports NUnit.Framework
 Imports CYVETO.SQLAuditor.Business
 Imports CYVETO.SQLAuditor.Business.Rules
