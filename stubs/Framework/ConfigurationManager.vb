@@ -30,15 +30,12 @@ Namespace Microsoft.ApplicationBlocks.ConfigurationManagement
             End Set
         End Property
 
-        Public Shared ReadOnly Property StoreFile() As String
-            Get
-                Dim file As String = System.Configuration.ConfigurationManager.AppSettings("ConfigurationStoreFile")
-                If String.IsNullOrEmpty(file) Then
-                    file = Path.Combine(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "SQLAuditor"), "ConfigurationStore.xml")
-                End If
-                Return file
-            End Get
-        End Property
+        ''' <summary>
+        ''' Read once, at the first use of the store: Mono's System.Web, once a web service proxy is
+        ''' built, answers later appSettings reads from its own (web) configuration.
+        ''' </summary>
+        Public Shared ReadOnly StoreFile As String = If(System.Configuration.ConfigurationManager.AppSettings("ConfigurationStoreFile"), _
+            Path.Combine(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "SQLAuditor"), "ConfigurationStore.xml"))
 
         Private Shared Function Store() As Dictionary(Of String, Object)
             If m_items Is Nothing Then

@@ -31,15 +31,9 @@ Namespace CYVETO.Framework.UsageLogging
             m_table = table
         End Sub
 
-        Public Shared ReadOnly Property Folder() As String
-            Get
-                Dim setting As String = System.Configuration.ConfigurationManager.AppSettings("UsageLogFolder")
-                If String.IsNullOrEmpty(setting) Then
-                    setting = Path.Combine(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "SQLAuditor"), "UsageLog")
-                End If
-                Return setting
-            End Get
-        End Property
+        ''' <summary>Read once, as the store's file is (see ConfigurationManager.StoreFile).</summary>
+        Public Shared ReadOnly Folder As String = If(System.Configuration.ConfigurationManager.AppSettings("UsageLogFolder"), _
+            Path.Combine(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "SQLAuditor"), "UsageLog"))
 
         ''' <summary>Delivers the rows on a worker thread, then raises LogCompleted.</summary>
         Public Sub LogAsync()

@@ -17,6 +17,8 @@ Public Class StartTests
             Dim start As New ProcessStartInfo("mono", """" & program & """")
             start.WorkingDirectory = folder
             start.UseShellExecute = False
+            ' The program keeps its settings under the user's local application data: here, the test's folder.
+            start.EnvironmentVariables("XDG_DATA_HOME") = folder
             start.RedirectStandardOutput = True
             Using run As Process = Process.Start(start)
                 Dim output As String = run.StandardOutput.ReadToEnd()
