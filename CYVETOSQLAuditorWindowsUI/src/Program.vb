@@ -36,7 +36,9 @@ Public Module Program
                 Dim problems As Integer = rule.RuleReportGeneratedResult.RecordsAffected
                 Console.WriteLine("{0,-10} {1,4}  {2}", If(rule.IsProcessed, rule.Status.ToString(), "Error"), problems, rule.RuleTitle)
                 If Not rule.IsProcessed Then Console.WriteLine("           {0}", rule.RuleReportGeneratedResult.Summary.Split(ControlChars.Lf)(0).Trim())
-                If rule.IsProcessed AndAlso problems > 0 AndAlso rule.CanGenerateScript Then
+                ' a rule that the unregistered version disables has no script either
+                Dim disabled As Boolean = rule.IsDisabledInUnregisteredVersion AndAlso g_RegoStatus <> CYVETO.Framework.Registration.RegistrationStatus.Registered
+                If rule.IsProcessed AndAlso problems > 0 AndAlso rule.CanGenerateScript AndAlso Not disabled Then
                     Try
                         scripts.WriteLine(rule.ScriptGenerate())
                     Catch ex As Exception

@@ -58,5 +58,17 @@ Public Class SqlServerTests
         Assert.AreEqual(1, basCYVETOGeneral.gRuleCollection.ProcessingAdventureRulesNumber)
     End Sub
 
+    <Test()> _
+    Public Sub UnregisteredVersionReportsADisabledRuleInsteadOfRunningIt()
+        TestStore.Scalar(m_store, "UPDATE tblRule SET HasToBeProcessed = (RuleID = 'RuleObjectNameIsReservedWord')")
+        basCYVETOGeneral.gRuleCollection = New SQLAuditorRuleCollection
+
+        Assert.IsTrue(New RulesEngine().ProcessRules())
+
+        Dim rule As SQLAuditorRuleBase = basCYVETOGeneral.gRuleCollection.Item(ERuleID.RuleObjectNameIsReservedWord.ToString())
+        Assert.AreEqual(1, rule.RuleReportGeneratedResult.RecordsAffected)
+        Assert.AreEqual("This rule is disabled in the unregistered version of SQL Auditor.", rule.GetReportTable()(0).Summary)
+    End Sub
+
 End Class
 End Namespace
