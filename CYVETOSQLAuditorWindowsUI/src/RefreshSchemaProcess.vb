@@ -20,7 +20,10 @@ Public Class RefreshSchemaProcess
             Else
                 SQLServerCurr = New SQLSchemaServer(gstrCnnStrAccessAuditorData)
             End If
-            Return If(New RulesEngine().ProcessRules(isUnitTest), DialogResult.Yes, DialogResult.No)
+            Dim started As DateTime = DateTime.Now
+            Dim processed As Boolean = New RulesEngine().ProcessRules(isUnitTest)
+            gLastRuleExecuteTimeTaken = DateTime.Now - started
+            Return If(processed, DialogResult.Yes, DialogResult.No)
         Catch ex As Exception
             ExceptionManager.Publish(ex)
             Return DialogResult.Abort

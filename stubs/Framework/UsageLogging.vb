@@ -35,9 +35,9 @@ Namespace CYVETO.Framework.UsageLogging
         Public Shared ReadOnly Folder As String = If(System.Configuration.ConfigurationManager.AppSettings("UsageLogFolder"), _
             Path.Combine(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "SQLAuditor"), "UsageLog"))
 
-        ''' <summary>Delivers the rows on a worker thread, then raises LogCompleted.</summary>
+        ''' <summary>Delivers the rows on a worker thread (one the program waits for at its end), then raises LogCompleted.</summary>
         Public Sub LogAsync()
-            ThreadPool.QueueUserWorkItem(AddressOf Deliver)
+            Call New Thread(AddressOf Deliver).Start()
         End Sub
 
         Private Sub Deliver(ByVal state As Object)

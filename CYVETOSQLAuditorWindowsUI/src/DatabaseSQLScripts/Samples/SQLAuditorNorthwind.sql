@@ -82,6 +82,11 @@ INSERT INTO [dbo].[Products] ([ProductName], [UnitPrice], [Discontinued], [LastM
 INSERT INTO [dbo].[OrderLines] ([OrderID], [ProductID], [Quantity]) VALUES (10248, 1, 12);
 INSERT INTO [dbo].[OrderLines] ([OrderID], [ProductID], [Quantity]) VALUES (10249, 2, 10);
 INSERT INTO [dbo].[OrderLines] ([OrderID], [ProductID], [Quantity]) VALUES (10999, 3, 5);
+INSERT INTO [dbo].[OrderLines] ([OrderID], [ProductID], [Quantity]) VALUES (10248, 2, 6);
+INSERT INTO [dbo].[OrderLines] ([OrderID], [ProductID], [Quantity]) VALUES (10248, 3, 7);
+INSERT INTO [dbo].[OrderLines] ([OrderID], [ProductID], [Quantity]) VALUES (10249, 1, 8);
+INSERT INTO [dbo].[OrderLines] ([OrderID], [ProductID], [Quantity]) VALUES (10249, 3, 9);
+INSERT INTO [dbo].[OrderLines] ([OrderID], [ProductID], [Quantity]) VALUES (10248, 2, 11);
 
 INSERT INTO [dbo].[Order Notes] ([NoteID], [Note], [User]) VALUES (1, 'Deliver before noon', 'maria');
 INSERT INTO [dbo].[CustomerDemographicsHistoryArchive] ([Description]) VALUES ('Archived segment');
