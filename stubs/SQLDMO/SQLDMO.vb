@@ -157,10 +157,16 @@ Namespace SQLDMO
             Else
                 connectionString &= String.Format("User ID={0};Password={1}", Login, Password)
             End If
+            Dim levels As New Dictionary(Of String, Integer)(StringComparer.OrdinalIgnoreCase)
             Try
                 Using connection As New SqlConnection(connectionString)
                     connection.Open()
                     m_folder = CStr(New SqlCommand("SELECT SERVERPROPERTY('InstanceDefaultDataPath')", connection).ExecuteScalar())
+                    Using reader As SqlDataReader = New SqlCommand("SELECT name, cmptlevel FROM master.dbo.sysdatabases", connection).ExecuteReader()
+                        While reader.Read()
+                            levels(reader.GetString(0)) = Convert.ToInt32(reader(1))
+                        End While
+                    End Using
                 End Using
             Catch ex As SqlException When ex.Number = 18456 OrElse ex.Number = 18452
                 Throw New COMException("[Microsoft][ODBC SQL Server Driver][SQL Server]" & ex.Message)
@@ -169,7 +175,7 @@ Namespace SQLDMO
             End Try
             m_databases = New List(Of Object)
             For Each file As String In Directory.GetFiles(m_folder, "*.db")
-                m_databases.Add(New Database2(file))
+                m_databases.Add(New Database2(file, levels(Path.GetFileNameWithoutExtension(file))))
             Next
         End Sub
 
@@ -200,11 +206,13 @@ Namespace SQLDMO
         Inherits NamedObject
 
         Private ReadOnly m_file As String
+        Private ReadOnly m_level As Integer
         Private m_tables As List(Of Object)
         Private m_views As List(Of Object)
 
-        Friend Sub New(ByVal file As String)
+        Friend Sub New(ByVal file As String, ByVal level As Integer)
             m_file = file
+            m_level = level
             Name = Path.GetFileNameWithoutExtension(file)
         End Sub
 
@@ -224,9 +232,10 @@ Namespace SQLDMO
             End Using
         End Sub
 
+        ''' <summary>The cmptlevel that the server's sysdatabases gives the database.</summary>
         Public ReadOnly Property CompatibilityLevel() As SQLDMO_COMP_LEVEL_TYPE
             Get
-                Return SQLDMO_COMP_LEVEL_TYPE.SQLDMOCompLvl_80
+                Return CType(m_level, SQLDMO_COMP_LEVEL_TYPE)
             End Get
         End Property
 
@@ -272,8 +281,8 @@ Namespace SQLDMO
     Public Class Database2
         Inherits Database
 
-        Friend Sub New(ByVal file As String)
-            MyBase.New(file)
+        Friend Sub New(ByVal file As String, ByVal level As Integer)
+            MyBase.New(file, level)
         End Sub
 
         Public ReadOnly Property Collation() As String

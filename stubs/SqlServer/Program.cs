@@ -5,7 +5,7 @@
  * T-SQL that the program sends into SQLite's: [dbo]. names, the catalog views it reads
  * (sysobjects, syscolumns, systypes, sysforeignkeys, sysdatabases), the functions and globals it
  * calls, sp_executesql parameters, xp_msver and sp_depends, and SQL Server's error texts.
- *   mono SqlServerStandIn.exe [--port=N] [--data=folder]
+ *   mono SqlServerStandIn.exe [--port=N] [--data=folder] [--version=ProductVersion] [--create=Name=script.sql]
  */
 using System;
 using System.Collections.Generic;
@@ -30,6 +30,10 @@ namespace SqlServerStandIn
         public static string Collation = Get("Collation", "SQL_Latin1_General_CP1_CI_AS");
         public static string LoginName = Get("LoginName", "sa");
         public static string LoginPassword = Get("LoginPassword", "sa");
+
+        /// <summary>A 7.00.x server holds level-70 databases and calls itself SQL Server 7.00; an 8.00.x one, level 80 and 2000.</summary>
+        public static int CompatibilityLevel { get { return ProductVersion.StartsWith("7.", StringComparison.Ordinal) ? 70 : 80; } }
+        public static string Release { get { return CompatibilityLevel == 70 ? "7.00" : "2000"; } }
 
         private static string Get(string key, string fallback)
         {
@@ -58,6 +62,7 @@ namespace SqlServerStandIn
             {
                 if (arg.StartsWith("--port=", StringComparison.Ordinal)) Settings.Port = int.Parse(arg.Substring(7));
                 if (arg.StartsWith("--data=", StringComparison.Ordinal)) Settings.DataFolder = arg.Substring(7);
+                if (arg.StartsWith("--version=", StringComparison.Ordinal)) Settings.ProductVersion = arg.Substring(10);
             }
             Directory.CreateDirectory(Settings.DataFolder);
             Functions.Init();
@@ -542,7 +547,7 @@ namespace SqlServerStandIn
                 text = Regex.Replace(text, @"(?:\[master\]|\bmaster)\s*\.\s*(?:\[dbo\]|dbo)?\s*\.\s*", "", RegexOptions.IgnoreCase);
                 text = Regex.Replace(text, @"(?:\[dbo\]|\bdbo)\s*\.\s*(?=[\[\w""])", "", RegexOptions.IgnoreCase);
                 text = Regex.Replace(text, @"@@SERVERNAME\b", "'" + Settings.ServerName + "'", RegexOptions.IgnoreCase);
-                text = Regex.Replace(text, @"@@VERSION\b", "'Microsoft SQL Server 2000 - " + Settings.ProductVersion + "'", RegexOptions.IgnoreCase);
+                text = Regex.Replace(text, @"@@VERSION\b", "'Microsoft SQL Server " + Settings.Release + " - " + Settings.ProductVersion + "'", RegexOptions.IgnoreCase);
                 text = Regex.Replace(text, @"@@TRANCOUNT\b", "0", RegexOptions.IgnoreCase);
                 text = Regex.Replace(text, @"\bAS\s+(?:small)?datetime\s*\)", "AS TEXT)", RegexOptions.IgnoreCase);
                 text = Regex.Replace(text, @"\bISNULL\s*\(", "IFNULL(", RegexOptions.IgnoreCase);
@@ -601,10 +606,10 @@ namespace SqlServerStandIn
                     int x = CatalogColumn.XType(type);
                     Insert("systypes", type, x, x, CatalogColumn.IsVariable(type) ? 1 : 0, CatalogColumn.FixedLength(type));
                 }
-                Insert("sysdatabases", 1, "master", 80, "2000-01-01 00:00:00");
+                Insert("sysdatabases", 1, "master", Settings.CompatibilityLevel, "2000-01-01 00:00:00");
                 int id = 5;
                 foreach (string file in Directory.GetFiles(Settings.DataFolder, "*.db"))
-                    Insert("sysdatabases", id++, Path.GetFileNameWithoutExtension(file), 80, File.GetCreationTime(file).ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture));
+                    Insert("sysdatabases", id++, Path.GetFileNameWithoutExtension(file), Settings.CompatibilityLevel, File.GetCreationTime(file).ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture));
                 transaction.Commit();
             }
         }

@@ -1,3 +1,4 @@
+Imports System.Data
 Imports System.Diagnostics
 Imports System.IO
 Imports NUnit.Framework
@@ -136,6 +137,36 @@ Public Class StartTests
         Finally
             TestStore.Remove(store)
         End Try
+    End Sub
+
+    <Test()> _
+    Public Sub RefreshOfAVersion7ServerGoesThroughItsBranch()
+        Dim tests As String = TestContext.CurrentContext.TestDirectory
+        Dim data As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        Dim server As New ProcessStartInfo("mono", String.Format("""{0}"" --port=14330 --version=7.00.1063 ""--data={1}"" ""--create=SQLAuditorNorthwind={2}""", _
+            Path.Combine(tests, "SqlServerStandIn.exe"), data, Path.Combine(tests, "DatabaseSQLScripts/Samples/SQLAuditorNorthwind.sql")))
+        server.UseShellExecute = False
+        server.RedirectStandardOutput = True
+        Dim store As String = TestStore.Use()
+        Using standIn As Process = Process.Start(server)
+            Try
+                Do Until standIn.StandardOutput.ReadLine().Contains("listening")
+                Loop
+                WorkingDatabaseSettings.CnnString = "Data Source=127.0.0.1,14330;Initial Catalog=SQLAuditorNorthwind;User ID=sa;Password=sa"
+                Dim schema As DataSet = New TELVIRIX.Scribe.Builder.Z_1().BuildDataSet("127.0.0.1,14330", Configuration.SAMPLES_DB_NAME, "sa", "sa", String.Empty)
+                Assert.AreEqual("SQLDMOCompLvl_70", schema.Tables("Databases").Rows(0)("Version"))
+
+                WindowsUI.RefreshSchemaProcess.RefreshSchema()
+                Assert.AreEqual(6, CInt(TestStore.Scalar(store, "SELECT COUNT(*) FROM schemaTables")))
+                Assert.AreEqual(35, CInt(TestStore.Scalar(store, "SELECT COUNT(*) FROM schemaColumns")))
+                Assert.AreEqual("70", TestStore.Scalar(store, "SELECT Version FROM schemaDatabases WHERE DatabaseCurrent"))
+            Finally
+                standIn.Kill()
+                standIn.WaitForExit()
+                Directory.Delete(data, True)
+                TestStore.Remove(store)
+            End Try
+        End Using
     End Sub
 
 End Class
