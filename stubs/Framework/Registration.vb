@@ -3,10 +3,13 @@
 
 Namespace CYVETO.Framework.Registration
 
-    ''' <summary>The answers of a licence check, in the order the program tests them.</summary>
+    ''' <summary>
+    ''' The answers of a licence check, in the order the program tests them (0 and 1 pass). A status
+    ''' that no check has set reads as 0, a trial.
+    ''' </summary>
     Public Enum RegistrationStatus
-        Registered = 0
-        Trial = 1
+        Trial = 0
+        Registered = 1
         TrialExpired = 2
         IncorrectlyInstalled = 3
     End Enum
