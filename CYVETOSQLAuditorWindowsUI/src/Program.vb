@@ -61,8 +61,7 @@ Public Module Program
                     Next
                 End If
                 ' a rule that the unregistered version disables has no script either
-                Dim disabled As Boolean = rule.IsDisabledInUnregisteredVersion AndAlso g_RegoStatus <> CYVETO.Framework.Registration.RegistrationStatus.Registered
-                If rule.IsProcessed AndAlso problems > 0 AndAlso rule.CanGenerateScript AndAlso Not disabled Then
+                If rule.IsProcessed AndAlso problems > 0 AndAlso rule.CanGenerateScript AndAlso Not rule.IsDisabledByRegistration Then
                     Try
                         scripts.WriteLine(FixScript(rule))
                     Catch ex As Exception

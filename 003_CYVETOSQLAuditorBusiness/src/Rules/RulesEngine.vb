@@ -180,7 +180,7 @@ Namespace Rules
                             'Get Wait Time 
                             ms = CInt(Int((100 * Rnd()) + 1))
                             System.Threading.Thread.Sleep(ms)
-                        ElseIf g_RegoStatus <> CYVETO.Framework.Registration.RegistrationStatus.Registered AndAlso rule.IsDisabledInUnregisteredVersion Then
+                        ElseIf rule.IsDisabledByRegistration Then
                             ' the unregistered version reports the rule as disabled instead of running it
                             rule.SetUnregisteredMessage()
                         Else

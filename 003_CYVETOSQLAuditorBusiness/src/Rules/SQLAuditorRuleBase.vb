@@ -366,6 +366,13 @@ Public MustInherit Class SQLAuditorRuleBase
         End Get
     End Property
 
+    ''' <summary>True while the product is not registered, for a rule disabled in the unregistered version.</summary>
+    Public ReadOnly Property IsDisabledByRegistration() As Boolean
+        Get
+            Return IsDisabledInUnregisteredVersion AndAlso g_RegoStatus <> CYVETO.Framework.Registration.RegistrationStatus.Registered
+        End Get
+    End Property
+
     'Allow to double click to run directly the wizard
     Private m_Enabled As Boolean = False
 
