@@ -34,9 +34,7 @@ Public Module Program
         UseLocalDataStore(Path.Combine(Application.StartupPath, System.Configuration.ConfigurationManager.AppSettings("AuditorDataFile")))
 
         SelectDatabase(args.FirstOrDefault(Function(arg) Not arg.StartsWith("/")))
-        Dim connection As New ConnectionString(WorkingDatabaseSettings.CnnString)
-        Dim answer As ESQLDMOTester = SQLDMOWorker.TestConnect(connection.PropertyValue("Data Source", Configuration.ServerNameDefaultValue), _
-            connection.PropertyValue("User ID", String.Empty), connection.PropertyValue("Password", String.Empty), connection.PropertyValue("Integrated Security", String.Empty))
+        Dim answer As ESQLDMOTester = RefreshSchemaProcess.TestConnect()
         If answer <> ESQLDMOTester.OK Then
             Console.Error.WriteLine("The connection test answered {0}: {1}", answer, SQLDMOWorker.LastExceptionMessage)
             Return 1

@@ -38,13 +38,10 @@ Public Class RefreshSchemaProcess
     ''' </summary>
     Public Shared Sub RefreshSchema()
         Dim started As DateTime = DateTime.Now
-        Dim connection As New ConnectionString(WorkingDatabaseSettings.CnnString)
-        Dim server As String = connection.PropertyValue("Data Source", Configuration.ServerNameDefaultValue)
+        Dim login As String() = SqlDmoLogin()
 
         MSSQL.HasCanceled = False
-        Dim schema As DataSet = New Z_1().BuildDataSet(server, WorkingDatabaseSettings.DatabaseName, _
-            connection.PropertyValue("User ID", String.Empty), connection.PropertyValue("Password", String.Empty), _
-            connection.PropertyValue("Integrated Security", String.Empty))
+        Dim schema As DataSet = New Z_1().BuildDataSet(login(0), WorkingDatabaseSettings.DatabaseName, login(1), login(2), login(3))
         If schema Is Nothing Then Throw New ApplicationException("The schema refresh was cancelled.")
 
         clsLocalDataHandling.SchemaSaveToAccessDatabase(schema)
@@ -59,5 +56,18 @@ Public Class RefreshSchemaProcess
         If Configuration.IsSampleDatabaseSelected Then Configuration.HasRefreshSchemaForSampleDatabase = True
         UsageLogManager.SendUsageLoggingSchemaRefresh(elapsed)
     End Sub
+
+    ''' <summary>Tests the SQL-DMO login that the refresh uses.</summary>
+    Public Shared Function TestConnect() As ESQLDMOTester
+        Dim login As String() = SqlDmoLogin()
+        Return SQLDMOWorker.TestConnect(login(0), login(1), login(2), login(3))
+    End Function
+
+    ''' <summary>The SQL-DMO login of the working connection string: server, login, password, integrated security.</summary>
+    Private Shared Function SqlDmoLogin() As String()
+        Dim connection As New ConnectionString(WorkingDatabaseSettings.CnnString)
+        Return New String() {connection.PropertyValue("Data Source", Configuration.ServerNameDefaultValue), connection.PropertyValue("User ID", String.Empty), _
+            connection.PropertyValue("Password", String.Empty), connection.PropertyValue("Integrated Security", String.Empty)}
+    End Function
 
 End Class
