@@ -8,13 +8,14 @@ Imports TELVIRIX.Scribe.Builder
 
 ''' <summary>
 ''' The program's start: checks the licence, stores the settings given, points the settings at the
-''' local data store, selects the database (the sample database, or the one whose connection
-''' string is the argument), tests the connection, refreshes its schema, processes the selected
+''' local data store, restores the default options and selects the rules when asked, selects the
+''' database (the sample database, or the one whose connection string is the argument), tests the
+''' connection, prints the average time of its earlier refreshes, refreshes its schema, processes the selected
 ''' rules, prints each rule's title, status, problem count and problems and the results summary,
-''' and writes the fix scripts of the rules with problems to a file; then counts the votes and
-''' runs the index wizards asked for.
-'''   CYVETO.SQLAuditor.WindowsUI.exe ["connection string"] [/set:Name=Value]... [/vote:RuleID=Agreement]...
-'''       [/clusteredindex[:Table.Column]] [/primarykey[:Table.Column]]
+''' and writes the fix scripts of the rules with problems to a file; then counts the votes, shows
+''' About, runs the index wizards asked for and starts the updater.
+'''   CYVETO.SQLAuditor.WindowsUI.exe ["connection string"] [/set:Name=Value]... [/reset] [/select:RuleID=True|False]...
+'''       [/vote:RuleID=Agreement]... [/about] [/clusteredindex[:Table.Column]] [/primarykey[:Table.Column]] [/update]
 ''' </summary>
 Public Module Program
 
@@ -32,6 +33,19 @@ Public Module Program
             Configuration.SetConfigurationValue(pair(0), pair(1))
         Next
         UseLocalDataStore(Path.Combine(Application.StartupPath, System.Configuration.ConfigurationManager.AppSettings("AuditorDataFile")))
+        ' Tools>Options, restore defaults
+        If Switches(args, "/reset").Any() Then
+            Configuration.ResetDefault()
+            For Each rule As SQLAuditorRuleBase In gRuleCollection
+                rule.ResetRuleOptions()
+            Next
+        End If
+        ' the rules page's ticks, kept in the rule table for later runs
+        For Each choice As String In Switches(args, "/select")
+            Dim pair As String() = choice.Split(New Char() {"="c}, 2)
+            CType(gRuleCollection.Item(pair(0)), SQLAuditorRuleBase).Selected = CBool(pair(1))
+            gRuleCollection.SaveToRuleTable()
+        Next
 
         SelectDatabase(args.FirstOrDefault(Function(arg) Not arg.StartsWith("/")))
         Dim answer As ESQLDMOTester = RefreshSchemaProcess.TestConnect()
@@ -41,6 +55,8 @@ Public Module Program
         End If
         Try
             Console.WriteLine("Auditing {0} on {1}", WorkingDatabaseSettings.DatabaseName, WorkingDatabaseSettings.ServerName)
+            Dim average As String = clsLocalDataHandling.SchemaDatabasesTimeGetAverage(WorkingDatabaseSettings.ServerName, WorkingDatabaseSettings.DatabaseName)
+            If average <> String.Empty Then Console.WriteLine("A schema refresh of this database takes {0} on average", average)
         Catch ex As SqlClient.SqlException
             Console.Error.WriteLine(ex.Message)
             Return 1
@@ -78,6 +94,7 @@ Public Module Program
                 Console.WriteLine("Votes for {0}: agree {1}, disagree {2}, too hard to implement {3}, ignore {4}, don't understand {5}; agreement {6:P0}", _
                     rule.RuleTitle, rule.AgreeTimes, rule.DisagreeTimes, rule.TooHardToImplementTimes, rule.IgnoreTimes, rule.DontUnderstandTimes, rule.RuleAgreementPercent)
             Next
+            If Switches(args, "/about").Any() Then About()
 
             If Switches(args, "/clusteredindex").Any() OrElse Switches(args, "/primarykey").Any() Then SQLSchemaIndex.PrepareClusteredIndexCandidateColumns()
             For Each choice As String In Switches(args, "/clusteredindex")
@@ -91,6 +108,7 @@ Public Module Program
             Next
         End Using
         Console.WriteLine("Fix scripts written to {0}", Path.GetFullPath(ScriptFileName))
+        If Switches(args, "/update").Any() Then AppUpdate()
         Return 0
     End Function
 

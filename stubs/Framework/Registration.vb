@@ -28,9 +28,11 @@ Namespace CYVETO.Framework.Registration
             m_version = version
         End Sub
 
-        ''' <summary>The licensee's name: none, as nothing is ever registered.</summary>
+        ''' <summary>
+        ''' The licensee's name: none, as nothing is ever registered. No key can be entered, so there
+        ''' is no dialog to show beside About, which its callers show themselves.
+        ''' </summary>
         Public Function IsRegistered(Optional ByVal showAboutDialog As Boolean = False) As String
-            If showAboutDialog Then ShowAbout()
             Return String.Empty
         End Function
 
@@ -39,8 +41,14 @@ Namespace CYVETO.Framework.Registration
             Return RegistrationStatus.Trial
         End Function
 
+        ''' <summary>The product, its version and the licence state; to the standard output when no window of the program is open.</summary>
         Public Sub ShowAbout()
-            System.Windows.Forms.MessageBox.Show(String.Format("{0} {1}{2}Unregistered (trial)", m_productName, m_version, Environment.NewLine), m_productName)
+            Dim text As String = String.Format("{0} {1}{2}Unregistered (trial)", m_productName, m_version, Environment.NewLine)
+            If System.Windows.Forms.Application.OpenForms.Count = 0 Then
+                Console.WriteLine(text)
+            Else
+                System.Windows.Forms.MessageBox.Show(text, m_productName)
+            End If
         End Sub
 
     End Class

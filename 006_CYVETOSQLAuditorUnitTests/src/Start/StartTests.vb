@@ -94,6 +94,52 @@ Public Class StartTests
     End Sub
 
     <Test()> _
+    Public Sub RuleSelectionIsKeptForTheNextRun()
+        Dim output As String = Nothing
+        Assert.AreEqual(0, Run(m_folder, output, "/select:RuleTableMissingPrimaryKey=False"))
+        Assert.AreEqual(0, Run(m_folder, output))
+        StringAssert.Contains("not selected 1", output)
+        StringAssert.DoesNotContain("15. Tables", output)
+        Assert.AreEqual(0, Run(m_folder, output, "/select:RuleTableMissingPrimaryKey=True"))
+        StringAssert.Contains("RedCross      1  15. Tables - Every table should have a primary key", output)
+        StringAssert.Contains("not selected 0", output)
+    End Sub
+
+    <Test()> _
+    Public Sub ResetStoresTheDefaultOptions()
+        Dim folder As String = Path.Combine(m_folder, "reset")
+        Directory.CreateDirectory(folder)
+        Dim output As String = Nothing
+        Assert.AreEqual(0, Run(folder, output, "/set:CommandTimeout=5", "/reset"))
+        Dim settings As String = File.ReadAllText(Path.Combine(folder, "SQLAuditor/ConfigurationStore.xml"))
+        StringAssert.Contains("<item key=""CommandTimeout"" value=""30"" />", settings)
+        StringAssert.Contains("<item key=""DatabaseCollation"" value=""SQL_Latin1_General_CP1_CS_AS"" />", settings)
+        StringAssert.Contains("is different from collation [SQL_Latin1_General_CP1_CS_AS] defined in Tools > Options", output)
+    End Sub
+
+    <Test()> _
+    Public Sub AboutShowsTheLicenceComponentsText()
+        Dim output As String = Nothing
+        Assert.AreEqual(0, Run(m_folder, output, "/about"))
+        StringAssert.Contains("CYVETO SQL Auditor 0.0.0.0" & Environment.NewLine & "Unregistered (trial)", output)
+    End Sub
+
+    <Test()> _
+    Public Sub UpdateStartsTheUpdaterBesideTheProgram()
+        Dim output As String = Nothing
+        Assert.AreEqual(0, Run(m_folder, output, "/update"))
+        StringAssert.Contains("WiseUpdt: no update source is reachable from here", output)
+    End Sub
+
+    <Test()> _
+    Public Sub SecondRunPrintsTheAverageRefreshTimeOfTheFirst()
+        Dim output As String = Nothing
+        StringAssert.DoesNotContain("on average", m_output)
+        Assert.AreEqual(0, Run(m_folder, output))
+        StringAssert.Contains("A schema refresh of this database takes 0:00:0", output)
+    End Sub
+
+    <Test()> _
     Public Sub VoteIsCountedAndSaved()
         Dim output As String = Nothing
         Assert.AreEqual(0, Run(m_folder, output, "/vote:RuleTableMissingPrimaryKey=Agree"))
