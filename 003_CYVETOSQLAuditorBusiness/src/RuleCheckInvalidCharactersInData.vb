@@ -78,6 +78,8 @@ Partial Public Class RuleCheckInvalidCharactersInData
                     sql.Append(" or ")
                 End If
 
+                ' LIKE wildcards are wrapped in brackets so they match only themselves.
+                c = c.Replace("[", "[[]").Replace("%", "[%]").Replace("_", "[_]")
                 ' Each single quote is doubled by way of the [@@] marker so the value stays inside
                 ' the SQL literal: it's becomes it[@@]s and then it''s. Replace changes every
                 ' occurrence in one pass.
@@ -167,7 +169,7 @@ Partial Public Class RuleCheckInvalidCharactersInData
     ''' </summary>
     Private Function GetCharColumns(ByVal columnTable As schemaColumnsDataSet.schemaColumnsDataTable, ByVal tableName As String) As String()
         'GO through all and check
-        Dim strFind As String = String.Format("{0}='{1}' and ({2} like '%char' or {2} like '%text')", schemaColumnsTable.ObjectName.ToString(), tableName, schemaColumnsTable.DataType.ToString())
+        Dim strFind As String = String.Format("{0}='{1}' and ({2} like '%char' or {2} like '%text')", schemaColumnsTable.ObjectName.ToString(), tableName.Replace("'", "''"), schemaColumnsTable.DataType.ToString())
         Dim rows() As DataRow = columnTable.Select(strFind)
         If rows.Length > 0 Then
             Dim columnNames(rows.Length - 1) As String
@@ -200,8 +202,8 @@ Partial Public Class RuleCheckInvalidCharactersInData
 
     ''' <summary>
     ''' Runs one count query per character column of each table in the current database and adds a
-    ''' report row for each column with at least one match. totalTable is raised once per such
-    ''' column, so a table with two matching columns adds 2; totalRecords adds up the counts.
+    ''' report row for each column with at least one match. totalTable is raised once per table
+    ''' with such a column, so a table with two matching columns adds 1; totalRecords adds up the counts.
     ''' </summary>
     Public Overrides Function ReportGenerate() As ReportGenerateResult
         Dim sqlSchemaDatabase As SQLSchemaDatabase = basCYVETOGeneral.SQLServerCurr.Databases.Current
@@ -223,6 +225,7 @@ Partial Public Class RuleCheckInvalidCharactersInData
             sqlCmd.CommandTimeout = WorkingDatabaseSettings.CommandTimeout
             sqlCmd.CommandType = System.Data.CommandType.Text
             For Each table As SQLSchemaTable In sqlSchemaDatabase.Tables
+                Dim tableCounted As Boolean = False
                 Dim columns() As String = GetCharColumns(objCol, table.Name)
                 If columns Is Nothing Then
                     Continue For
@@ -247,12 +250,15 @@ Partial Public Class RuleCheckInvalidCharactersInData
                     Dim num As Integer = Common.IntegerHelper.Parse(o.ToString(), 0)
                     If num > 0 Then
 
-                        totalTable += 1
+                        If Not tableCounted Then
+                            totalTable += 1
+                            tableCounted = True
+                        End If
                         totalRecords += num
                         ' The row name reads Table.Column and the summary reads N record(s).
                         ' ScriptGenerate later reads ParentName and ObjectName from the report
                         ' rows to rebuild the SELECT.
-                        InsertReportRow(CStr(table.ID), String.Format("{0}.{1}", table.Name, columnName), String.Format("{0} record(s)", num), String.Format("[{0}].[{1}]", table.Owner, table.Name), columnName)
+                        InsertReportRow(CStr(table.ID), String.Format("{0}.{1}", table.Name, columnName), String.Format("{0} record(s)", num), String.Format("[{0}].[{1}]", QuoteIdentifier(table.Owner), QuoteIdentifier(table.Name)), columnName)
                     End If
                 Next
             Next
@@ -265,7 +271,7 @@ Partial Public Class RuleCheckInvalidCharactersInData
             End If
         End Try
 
-        ' Example: matches of 5 and 7 records in two columns give RecordsAffected 2 and the
+        ' Example: matches of 5 and 7 records in two tables give RecordsAffected 2 and the
         ' summary "12 record(s) in 2 table(s)".
         RuleReportGeneratedResult.RecordsAffected = totalTable
         RuleReportGeneratedResult.Summary = String.Format("{0} record(s) in {1} table(s)", totalRecords, totalTable)
