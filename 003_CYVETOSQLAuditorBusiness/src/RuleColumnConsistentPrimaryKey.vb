@@ -11,12 +11,13 @@ Partial Public Class RuleColumnConsistentPrimaryKey
     ''' </summary>
     Private numberOfTablesFound As Integer = 0
     ''' <summary>
-    ''' The message formats take the table name as {0}. For table Employee, this one gives "Column
+    ''' The message formats take the table name as {0}; the first and third take the column name
+    ''' that the rule looks for. For table Employee and suffix ID, this one gives "Column
     ''' [EmployeeID] does not exist.".
     ''' </summary>
-    Private strFormatNotFound As String = "Column [{0}ID] does not exist."
+    Private strFormatNotFound As String = "Column [{0}] does not exist."
     Private strFormatNotFoundInTable As String = "Column [{0}ID] does not exist in Table [{0}]."
-    Private strFormatNotPramiryKey As String = "Column [{0}ID] is not a primary key column."
+    Private strFormatNotPramiryKey As String = "Column [{0}] is not a primary key column."
     Private strFormatNotPramiryKeyInTable As String = "Column [{0}ID] is not a primary key column in Table [{0}]."
     ''' <summary>
     ''' Report ID given to every row this rule inserts.
@@ -65,11 +66,11 @@ Partial Public Class RuleColumnConsistentPrimaryKey
             Key = objRow.ObjectName
 
             If Not FindColumn(tableNames, objRow.ObjectName) Then
-                msg = String.Format(strFormatNotFound, objRow.ObjectName)
+                msg = String.Format(strFormatNotFound, GetDestPrimaryColumnName(objRow.ObjectName))
                 numberOfTablesFound += 1
                 InsertReportRow(defaultReportIDString, objRow.ObjectName, msg)
             ElseIf Not FindColumn(tableNames, objRow.ObjectName, MyRuleOption.IsTreatAsPrimaryKey) Then
-                msg = String.Format(strFormatNotPramiryKey, objRow.ObjectName)
+                msg = String.Format(strFormatNotPramiryKey, GetDestPrimaryColumnName(objRow.ObjectName))
                 numberOfTablesFound += 1
                 InsertReportRow(defaultReportIDString, objRow.ObjectName, msg)
             End If
@@ -95,11 +96,11 @@ Partial Public Class RuleColumnConsistentPrimaryKey
 #Region " Local functions"
     ''' <summary>
     ''' Loads, through clsLocalDataHandling, every column row whose object type is Table into a new
-    ''' typed table. No ordering is requested.
+    ''' typed table, ordered by object name so that rows of one table come together.
     ''' </summary>
     Private Function GetResultTable() As viewschemaColumnsDataSet.viewschemaColumnsDataTable
         Dim table As New viewschemaColumnsDataSet.viewschemaColumnsDataTable
-        clsLocalDataHandling.GetTableFromAccessDB(table, String.Format("select * from schemaColumns WHERE objecttype='Table'"), CommandType.Text)
+        clsLocalDataHandling.GetTableFromAccessDB(table, String.Format("select * from schemaColumns WHERE objecttype='Table' ORDER BY ObjectName"), CommandType.Text)
         Return table
     End Function
 
@@ -114,7 +115,7 @@ Partial Public Class RuleColumnConsistentPrimaryKey
     Private Overloads Function FindColumn(ByVal tbl As DataTable, ByVal tblName As String, ByVal isFindPrimaryKey As Boolean) As Boolean
 
         'Changes to name="[TableName]ID" from name like "ID" in version 1.2
-        Dim findOption As String = String.Format("ObjectName='{0}' and [Name]='{1}'", tblName, GetDestPrimaryColumnName(tblName))
+        Dim findOption As String = String.Format("ObjectName='{0}' and [Name]='{1}'", tblName.Replace("'", "''"), GetDestPrimaryColumnName(tblName).Replace("'", "''"))
         ' Example: Employee with isFindPrimaryKey set gives ObjectName='Employee' and
         ' [Name]='EmployeeID' and [Key]=True. Any matching row returns True.
         If isFindPrimaryKey Then
@@ -125,8 +126,8 @@ Partial Public Class RuleColumnConsistentPrimaryKey
 
     'Created in version 1.2
     Private Function GetDestPrimaryColumnName(ByVal tblName As String) As String
-        ' Always appends ID to the table name, so Employee gives EmployeeID.
-        Return String.Format("{0}ID", tblName)
+        ' Appends the configured suffix to the table name, so Employee with suffix ID gives EmployeeID.
+        Return String.Format("{0}{1}", tblName, IIf(MyRuleOption.IsDefaultSuffix, _defaultVale_primaryKeySuffix, MyRuleOption.OtherSuffix))
     End Function
 #End Region
 
