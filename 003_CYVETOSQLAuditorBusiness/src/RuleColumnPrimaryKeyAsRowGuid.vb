@@ -96,6 +96,7 @@ Partial Public Class RuleColumnPrimaryKeyAsRowGuid
 
     Private Function FindColumn(ByVal table As DataTable, ByVal tblName As String, ByVal findOption As RulePrimaryKeyColumnsOption.EPrimaryColumnDataType) As Boolean
         Dim findStr As String = String.Empty
+        tblName = tblName.Replace("'", "''")
         ' Any value other than RowGUID takes the Int branch. In that branch a key column of type
         ' smallint, for example, does not match, so its table fails.
         If findOption = RulePrimaryKeyColumnsOption.EPrimaryColumnDataType.RowGUID Then
