@@ -179,9 +179,9 @@ Namespace Rules
                                     End If
                                 Next
 
-                            ' Here a column is reported when it has at least one constraint but
-                            ' none containing <>''. A column with no constraints at all counts as
-                            ' compliant and is not reported.
+                            ' Here a column is reported when none of its constraints contains
+                            ' <>'', or when it does not allow NULLs. A column with no constraints
+                            ' at all lacks the check and is reported.
                             Case "RuleCharAllowNullNoEmptyString" 'all character fields allow nulls and don't allow an empty string(done)
                                 ' Same EmployeeNotes bypass as the other rules, written with
                                 ' ToLower; under Option Compare Text both forms ignore case.
@@ -199,7 +199,7 @@ Namespace Rules
                                 End If
 
                                 ' Starts False so that a column whose constraints all lack <>'' is
-                                ' flagged. The Else branch below sets it True when the column has
+                                ' flagged. The Else branch below keeps it False when the column has
                                 ' no constraints.
                                 Dim blnFoundConstraint As Boolean = False
 
@@ -223,24 +223,24 @@ Namespace Rules
                                     Next
 
                                 Else
-                                    ' With zero constraints the column is treated as found, so it
-                                    ' cannot be reported under this rule.
-                                    blnFoundConstraint = True
+                                    ' With zero constraints no check is found, so the column is
+                                    ' reported under this rule.
+                                    blnFoundConstraint = False
                                 End If
 
-                                ' The NOT NULL test sits inside this block, so a NOT NULL column
-                                ' is reported only when it also lacks the check. The message then
-                                ' reads "Column [Code] allows empty strings and does not allow
-                                ' NULLs".
+                                ' The NOT NULL test follows this block, so a NOT NULL column is
+                                ' reported whether or not it lacks the check. When both apply the
+                                ' message reads "Column [Code] allows empty strings and does not
+                                ' allow NULLs".
                                 If Not blnFoundConstraint Then
                                     objectName = "Column [" & currentColumn.Name & "] allows empty strings"
+                                End If
 
-                                    If Not currentColumn.IsAllow_Nulls Then
-                                        If objectName = String.Empty Then
-                                            objectName = "Column [" & currentColumn.Name & "] does not allow NULLs"
-                                        Else
-                                            objectName = objectName & " and does not allow NULLs"
-                                        End If
+                                If Not currentColumn.IsAllow_Nulls Then
+                                    If objectName = String.Empty Then
+                                        objectName = "Column [" & currentColumn.Name & "] does not allow NULLs"
+                                    Else
+                                        objectName = objectName & " and does not allow NULLs"
                                     End If
                                 End If
 
@@ -801,11 +801,11 @@ nextColumn:
                                             'to make checking for constraints easier remove any extra spaces
                                             constraintText = currentConstraint.Text.Replace(" <> ''", "<>''")
                                             'to make checking for constraints easier remove any extra spaces
-                                            constraintText = currentConstraint.Text.Replace("<> ''", "<>''")
+                                            constraintText = constraintText.Replace("<> ''", "<>''")
 
-                                            ' The search text includes the spaces around <>, tied
+                                            ' The search text has no spaces around <>, tied
                                             ' to the column's bracketed name.
-                                            constraintTextPosition = constraintText.IndexOf("[" + currentColumn.Name + "] <> ''")
+                                            constraintTextPosition = constraintText.IndexOf("[" + currentColumn.Name + "]<>''")
 
                                             If constraintTextPosition > 0 Then
                                                 '******** Found a Check constraint ********
@@ -943,6 +943,7 @@ processColumn:
                                     ' columns get the UPDATE and ALTER; NOT NULL columns that
                                     ' reached here because a constraint names them get no data
                                     ' change.
+                                    allowNullsOnFieldsThatOriginallyAllowedIt = currentColumn.IsAllow_Nulls
                                     If blnColumnAllowsNullsOrBlanks Then 'nullable
 
                                         script.AppendPrintStatement("Column " & strFullColumnDescription & ": replacing NULLs with empty strings")
@@ -975,6 +976,7 @@ processColumn:
                                     End If
                                 Case "RuleCharNoEmptyStringCheckConstraint"
                                     'in this case the data is not modified or removed, but the column constraints are modified
+                                    allowNullsOnFieldsThatOriginallyAllowedIt = currentColumn.IsAllow_Nulls
                             End Select
 
                             '******** create defaults ********
