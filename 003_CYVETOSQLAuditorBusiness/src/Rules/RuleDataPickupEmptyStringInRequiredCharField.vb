@@ -85,7 +85,7 @@ Namespace Rules
             For Each tempRow As viewschemaColumnsRow In tableHandler.Rows
                 ' Selects the rows holding empty strings in that column, so they can be inspected
                 ' before being corrected by hand.
-                scriptLine = String.Format("SELECT * FROM [{0}] WHERE [{1}]=''", tempRow.ObjectName, tempRow.Name)
+                scriptLine = String.Format("SELECT * FROM [{0}] WHERE [{1}]=''", tempRow.ObjectName.Replace("]", "]]"), tempRow.Name.Replace("]", "]]"))
                 retVar.AppendComment(String.Format("Column [{0}] of table [{1}]: {2} record{3}.", _
                     tempRow.Name, tempRow.ObjectName, tempRow.EmptyNotNULLStringCount, _
                     IIf(tempRow.EmptyNotNULLStringCount > 1, "s", String.Empty)))
