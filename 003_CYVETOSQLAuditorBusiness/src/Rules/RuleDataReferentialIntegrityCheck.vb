@@ -164,6 +164,9 @@ Namespace Rules
                 If SQLConnection.State = ConnectionState.Open Then
                     SQLConnection.Close()
                 End If
+                If OLEDBConnection.State = ConnectionState.Open Then
+                    OLEDBConnection.Close()
+                End If
             End Try
 
         End Function
