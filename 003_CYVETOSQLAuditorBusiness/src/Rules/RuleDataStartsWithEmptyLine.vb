@@ -142,9 +142,9 @@ Namespace Rules
                     ' value is kept whole: CR LF "abc" becomes "abc". The WHERE clause repeats the
                     ' report's test, so only matching rows change. The table is named without its
                     ' owner.
-                    sqlBuilder.Append("UPDATE [" & oRow.Item("TableName").ToString() & "]" & _
-                      vbNewLine & vbTab & "SET [" & oRow.Item("ColumnName").ToString() & "] = " & "SUBSTRING([" + oRow.Item("ColumnName").ToString() & "], 3, DATALENGTH(" & oRow.Item("ColumnName").ToString() & "))" & _
-                       System.Environment.NewLine & "WHERE CHARINDEX(char(13),[" & oRow.Item("ColumnName").ToString() & "],1) = 1 AND CHARINDEX(char(10),[" & oRow.Item("ColumnName").ToString() & "],1) = 2")
+                    sqlBuilder.Append("UPDATE [" & oRow.Item("TableName").ToString().Replace("]", "]]") & "]" & _
+                      vbNewLine & vbTab & "SET [" & oRow.Item("ColumnName").ToString().Replace("]", "]]") & "] = " & "SUBSTRING([" + oRow.Item("ColumnName").ToString().Replace("]", "]]") & "], 3, DATALENGTH([" & oRow.Item("ColumnName").ToString().Replace("]", "]]") & "]))" & _
+                       System.Environment.NewLine & "WHERE CHARINDEX(char(13),[" & oRow.Item("ColumnName").ToString().Replace("]", "]]") & "],1) = 1 AND CHARINDEX(char(10),[" & oRow.Item("ColumnName").ToString().Replace("]", "]]") & "],1) = 2")
 
                     sqlBuilder.AppendNewLine()
                 Next
