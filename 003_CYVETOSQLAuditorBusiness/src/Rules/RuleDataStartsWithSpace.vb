@@ -140,23 +140,23 @@ Namespace Rules
                     ' branch as well.
                     If oRow.Item("DataType").ToString() = "text" Or oRow.Item("DataType").ToString() = "ntext" Then
 
-                        sqlBuilder.Append("UPDATE [" & oRow.Item("TableName").ToString() & "]" & _
+                        sqlBuilder.Append("UPDATE [" & oRow.Item("TableName").ToString().Replace("]", "]]") & "]" & _
                             System.Environment.NewLine & _
-                            vbTab & "SET [" & oRow.Item("ColumnName").ToString() & "] = " & "SUBSTRING([" + oRow.Item("ColumnName").ToString() & "], 2, DATALENGTH(" & oRow.Item("ColumnName").ToString() & "))" & _
+                            vbTab & "SET [" & oRow.Item("ColumnName").ToString().Replace("]", "]]") & "] = " & "SUBSTRING([" + oRow.Item("ColumnName").ToString().Replace("]", "]]") & "], 2, DATALENGTH([" & oRow.Item("ColumnName").ToString().Replace("]", "]]") & "]))" & _
                                 System.Environment.NewLine & _
-                            "WHERE CHARINDEX(char(32),[" & oRow.Item("ColumnName").ToString() & "],1) = 1" & _
+                            "WHERE CHARINDEX(char(32),[" & oRow.Item("ColumnName").ToString().Replace("]", "]]") & "],1) = 1" & _
                                 System.Environment.NewLine & _
-                            "AND DATALENGTH([" & oRow.Item("ColumnName").ToString() & "]) > 0 ")
+                            "AND DATALENGTH([" & oRow.Item("ColumnName").ToString().Replace("]", "]]") & "]) > 0 ")
                     Else
                         ' For the other types LTRIM removes all leading spaces in one pass: "
                         ' abc" becomes "abc".
-                        sqlBuilder.Append("UPDATE [" & oRow.Item("TableName").ToString() & "]" & _
+                        sqlBuilder.Append("UPDATE [" & oRow.Item("TableName").ToString().Replace("]", "]]") & "]" & _
                             System.Environment.NewLine & _
-                            vbTab & "SET [" & oRow.Item("ColumnName").ToString() & "] = LTRIM([" + oRow.Item("ColumnName").ToString() & "])" & _
+                            vbTab & "SET [" & oRow.Item("ColumnName").ToString().Replace("]", "]]") & "] = LTRIM([" + oRow.Item("ColumnName").ToString().Replace("]", "]]") & "])" & _
                                 System.Environment.NewLine & _
-                            "WHERE CHARINDEX(char(32),[" & oRow.Item("ColumnName").ToString() & "],1) = 1" & _
+                            "WHERE CHARINDEX(char(32),[" & oRow.Item("ColumnName").ToString().Replace("]", "]]") & "],1) = 1" & _
                                 System.Environment.NewLine & _
-                            "AND DATALENGTH([" & oRow.Item("ColumnName").ToString() & "]) > 0 ")
+                            "AND DATALENGTH([" & oRow.Item("ColumnName").ToString().Replace("]", "]]") & "]) > 0 ")
                     End If
 
                     ' A blank line separates each column's statements.
