@@ -258,11 +258,12 @@ Namespace Rules
                 For Each c As SQLSchemaColumn In t.Columns
                     Dim booFoundDataTypeOnce As Boolean = False
                     ' Rows are matched to the column by table and column name, case-insensitively;
-                    ' the owner is not compared, and if several rows match, the last one decides
-                    ' the target type.
+                    ' the owner is compared through the row summary, and if several rows match,
+                    ' the last one decides the target type.
                     For Each objRow As tblReportDataSet.tblReportRow In objTable
                         If objRow.ParentName.ToLower = t.Name.ToLower _
-                           AndAlso objRow.Name.ToLower = c.Name.ToLower Then
+                           AndAlso objRow.Name.ToLower = c.Name.ToLower _
+                           AndAlso objRow.Summary.StartsWith(String.Format("Change [{0}].[{1}].[{2}] from ", t.Owner, t.Name, c.Name), StringComparison.OrdinalIgnoreCase) Then
 
                             strFromDataType = c.Datatype
                             strToDataType = objRow.ObjectName
@@ -563,6 +564,7 @@ Namespace Rules
                 RuleOptionsManager.SetRuleOptionValue(EnumRuleId, ERuleOptionField.EnableToChangeBigintToInt, MyRuleOption.EnableToChangeBigintToInt)
                 SetTitle(op)
             End If
+            Return True
         End Function
 
 
