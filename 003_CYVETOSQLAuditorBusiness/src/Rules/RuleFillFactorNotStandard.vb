@@ -46,13 +46,13 @@ Public Class RuleFillFactorNotStandard
         Dim indexName As String = ""
 
         For Each tbl In db.Tables
+            indexName = ""
             For Each ix In tbl.Indexes
                 'Sometimes a table can have the same index twice
                 'This should ignore it
                 If ix.Name = indexName Then
                     ' Only a repeat of the index visited immediately before is skipped. indexName
-                    ' is not reset per table, so the comparison also runs between the last index
-                    ' of one table and the first index of the next.
+                    ' is reset for each table, so indexes of different tables are never compared.
                     Continue For
                 Else
                     indexName = ix.Name
@@ -107,6 +107,7 @@ Public Class RuleFillFactorNotStandard
 
 
         For Each tbl As SQLSchemaTable In db.Tables
+            currentIndex = ""
             For Each ix As SQLSchemaIndex In tbl.Indexes
 
                 'Sometimes a table can have the same index twice
