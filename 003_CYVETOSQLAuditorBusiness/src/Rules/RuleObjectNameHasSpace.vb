@@ -109,8 +109,8 @@ Public Class RuleObjectNameHasSpace : Inherits SQLAuditorRuleBase
                             sb.AppendLine(String.Format("--EXEC sp_depends '[{0}]'", pName))
                             ' Single quotes are doubled so each name stays inside its T-SQL string
                             ' literal: "Bob's Fn" becomes '[Bob''s Fn]' and the new name
-                            ' '[Bob''sFn]'.
-                            sb.AppendLine(String.Format("EXEC sp_rename '[{0}]', '[{1}]'", pName.Replace("'", "''"), cName.Replace("'", "''")))
+                            ' 'Bob''sFn'.
+                            sb.AppendLine(String.Format("EXEC sp_rename '[{0}]', '{1}'", pName.Replace("'", "''"), cName.Replace("'", "''")))
                         Case "Stored"
 
 
