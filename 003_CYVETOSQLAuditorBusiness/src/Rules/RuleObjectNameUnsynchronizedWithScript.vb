@@ -14,7 +14,7 @@ Namespace Rules
 ''' found in its creation script, and acts on every mismatch. ReportGenerate writes one row per
 ''' mismatch into tblReport in the local Access database. ScriptGenerate builds a script that drops
 ''' and then recreates each mismatched object. After that script runs, ScriptHasBeenRun marks the
-''' procedure and view schemas as stale, so IsRefreshRequired returns True until they are reloaded.
+''' procedure, view and trigger schemas as stale, so IsRefreshRequired returns True until they are reloaded.
 ''' Because of Option Compare Text, every string comparison with &lt;&gt; here ignores case.
 ''' </summary>
 Public Class RuleObjectNameUnsynchronizedWithScript : Inherits SQLAuditorRuleBase
@@ -158,20 +158,22 @@ Public Class RuleObjectNameUnsynchronizedWithScript : Inherits SQLAuditorRuleBas
     Public Overrides Sub ScriptHasBeenRun()
 
         Dim db As SQLSchemaDatabase = basCYVETOGeneral.SQLServerCurr.Databases.Current
-        ' Only the procedure and view collections are flagged as stale; IsRefreshRequired reads
-        ' these same two flags along with the database-level one.
+        ' The procedure, view and trigger collections are flagged as stale; IsRefreshRequired reads
+        ' these same three flags along with the database-level one.
         db.StoredProcedures.IsSchemaCurrent = False
         db.Views.IsSchemaCurrent = False
+        db.Triggers.IsSchemaCurrent = False
 
     End Sub
 
     Public Overrides Function IsRefreshRequired() As Boolean
         Dim db As SQLSchemaDatabase = basCYVETOGeneral.SQLServerCurr.Databases.Current
-        ' A refresh is required when any one of the database, procedure or view flags is False;
-        ' trigger state is not checked.
+        ' A refresh is required when any one of the database, procedure, view or trigger flags
+        ' is False.
         If db.IsSchemaCurrent _
             AndAlso db.StoredProcedures.IsSchemaCurrent _
-            AndAlso db.Views.IsSchemaCurrent Then
+            AndAlso db.Views.IsSchemaCurrent _
+            AndAlso db.Triggers.IsSchemaCurrent Then
             Return False
         Else
             Return True
