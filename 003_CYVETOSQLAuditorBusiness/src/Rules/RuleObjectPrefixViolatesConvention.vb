@@ -67,9 +67,8 @@ Public Class RuleObjectPrefixViolatesConvention
     Private Function IsSQLDeployAddedTable(ByVal TableName As String) As Boolean
         'whether the table is added by SQLDeploys
         Dim matchString As String = "_zsDataVersion,"
-        ' The name is not escaped, so any regex metacharacters in a table name act as pattern
-        ' syntax.
-        Return Regex.Match(matchString, String.Format("\b{0}\b", TableName), RegexOptions.IgnoreCase).Success
+        ' The name is escaped, so any regex metacharacters in a table name match literally.
+        Return Regex.Match(matchString, String.Format("\b{0}\b", Regex.Escape(TableName)), RegexOptions.IgnoreCase).Success
     End Function
 
     ''' <summary>
@@ -260,9 +259,9 @@ section5:
             prefix = GetPrefixForIndex(indexRow)
             If prefix = String.Empty Then Continue For
 
-            ' The index name is lowercased and trimmed before the StartsWith test, but the prefix
-            ' is used exactly as GetFirstDefaultPrefix returns it.
-            If Not indexRow.Name.ToLower.Trim.StartsWith(prefix) Then
+            ' The index name is lowercased and trimmed, and the prefix lowercased, before the
+            ' StartsWith test.
+            If Not indexRow.Name.ToLower.Trim.StartsWith(prefix.ToLower) Then
                 message = String.Format(sMessageFormat, EDatabaseObject.Index.ToString, indexRow.Name, prefix)
                 InsertReportRow(indexRow.Name, message)
             End If
@@ -284,12 +283,12 @@ section5:
             Next
         End If
 
-        ' No option flag gates this foreign-key check. Every key row from schemaKeysService is
-        ' examined.
+        ' The ShouldHaveSameColumnNameInConstraint option gates this foreign-key check. Every key
+        ' row from schemaKeysService is examined.
         Dim schemaKeysDS As New schemaKeysDataSet
         Dim tmpKeysService As New schemaKeysService
         tmpKeysService.GetAll(schemaKeysDS)
-        If schemaKeysDS.schemaKeys.Count > 0 Then
+        If MyRuleOption.ShouldHaveSameColumnNameInConstraint AndAlso schemaKeysDS.schemaKeys.Count > 0 Then
             For Each tmpRow As schemaKeysDataSet.schemaKeysRow In schemaKeysDS.schemaKeys.Rows
                 ' Self-referencing keys are ignored. A row is reported only when the key and
                 ' referenced column names differ. For example, Orders.CustID ->
@@ -315,7 +314,7 @@ section5:
     ''' <summary>
     ''' Applies the three patterns from GetRegexExps in order, each pass working on the previous
     ''' pass's output, and lets CapText decide each match. The object's own name is matched first,
-    ''' case-sensitively and as a pattern, so that table names occurring inside it stay untouched.
+    ''' case-sensitively and as literal text, so that table names occurring inside it stay untouched.
     ''' The shared fields make this method non-reentrant.
     ''' </summary>
     Public Function ReplaceTableName(ByVal tnOption As TableNameOption, ByVal script As String, ByVal objectName As String) As String
@@ -325,7 +324,7 @@ section5:
 
         tableRegexExpArray = GetRegexExps(tnOption)
         result = script
-        currentObjectNameMatches = Regex.Matches(script, objectName)
+        currentObjectNameMatches = Regex.Matches(script, Regex.Escape(objectName))
         For i = 0 To tableRegexExpArray.Length - 1
             result = Regex.Replace(result, tableRegexExpArray(i), AddressOf CapText, RegexOptions.IgnoreCase)
         Next
@@ -345,8 +344,8 @@ section5:
 
     ''' <summary>
     ''' A match that starts inside any occurrence of the scripted object's own name is returned as
-    ''' is. Otherwise the old table name is replaced case-insensitively within the matched text
-    ''' only. For example, when table usr is renamed to tblusr, a match starting inside trigger name
+    ''' is. Otherwise the old table name, as literal text, is replaced case-insensitively within the
+    ''' matched text only. For example, when table usr is renamed to tblusr, a match starting inside trigger name
     ''' trg_usr_audit is kept.
     ''' </summary>
     Private Function CapText(ByVal m As System.Text.RegularExpressions.Match) As String
@@ -357,7 +356,7 @@ section5:
             If m.Index >= foundObject.Index AndAlso m.Index < foundObject.Index + foundObject.Length Then Return sFound
         Next
 
-        sFound = Regex.Replace(sFound, m_oldTableName, m_newTableName, RegexOptions.IgnoreCase)
+        sFound = Regex.Replace(sFound, Regex.Escape(m_oldTableName), m_newTableName.Replace("$", "$$"), RegexOptions.IgnoreCase)
 
         Return sFound
 
@@ -365,7 +364,7 @@ section5:
 
     ''' <summary>
     ''' Sets the shared old and new names, trimmed, and fills three patterns from the configured
-    ''' format strings. Argument {0} is the old name. Argument {1} is "*", or empty when the name
+    ''' format strings. Argument {0} is the old name, escaped as literal text. Argument {1} is "*", or empty when the name
     ''' contains a space. Only step 1 gets {2}: empty when the owner is dbo in any case, otherwise
     ''' "|" followed by the owner.
     ''' </summary>
@@ -384,9 +383,9 @@ section5:
             stepFliterWord = ""
         End If
 
-        regexArray(0) = String.Format(Common.Configuration.RegexForReplaceTableNameStep1, m_oldTableName, stepFliterWord, IIf(tnOption.Owner.ToLower = "dbo", "", "|" & tnOption.Owner))
-        regexArray(1) = String.Format(Common.Configuration.RegexForReplaceTableNameStep2, m_oldTableName, stepFliterWord)
-        regexArray(2) = String.Format(Common.Configuration.RegexForReplaceTableNameStep3, m_oldTableName, stepFliterWord)
+        regexArray(0) = String.Format(Common.Configuration.RegexForReplaceTableNameStep1, Regex.Escape(m_oldTableName), stepFliterWord, IIf(tnOption.Owner.ToLower = "dbo", "", "|" & tnOption.Owner))
+        regexArray(1) = String.Format(Common.Configuration.RegexForReplaceTableNameStep2, Regex.Escape(m_oldTableName), stepFliterWord)
+        regexArray(2) = String.Format(Common.Configuration.RegexForReplaceTableNameStep3, Regex.Escape(m_oldTableName), stepFliterWord)
 
         Return regexArray
 
@@ -632,7 +631,7 @@ section3:
                     ' A view with dependences gets only a commented-out sp_depends line. Otherwise
                     ' it is dropped under its old name and created with Name briefly set to the
                     ' new name.
-                    If result.HasDependence Then
+                    If result.HasDependence OrElse result.FoundException Then
                         If result.FoundException Then
                             scriptBuilder.AppendComment(String.Format("Cannot renaming view [{0}] to [{1}] - {2};", currentName, newName, result.ExceptionMessage))
                             scriptBuilder.Append("--EXEC sp_depends '" & currentName & "'" & Environment.NewLine)
@@ -685,7 +684,7 @@ section4:
                     ' Works like the view branch: a dependence leaves only a commented-out
                     ' sp_depends line, otherwise the procedure is dropped and recreated under the
                     ' new name.
-                    If result.HasDependence Then
+                    If result.HasDependence OrElse result.FoundException Then
                         If result.FoundException Then
                             scriptBuilder.AppendComment(String.Format("Cannot renaming stored procedure [{0}] to [{1}] - {2};", currentName, newName, result.ExceptionMessage))
                             scriptBuilder.Append("--EXEC sp_depends '" & currentName & "'" & Environment.NewLine)
@@ -713,8 +712,8 @@ section4:
         'Section 5: Indexes
 section5:
         ' Holds lowercased "object_newindexname" keys so that each new index is created at most
-        ' once per object. A later row producing the same key still gets its DROP but no second
-        ' CREATE.
+        ' once per object. A later row producing the same key is skipped, so its index is neither
+        ' dropped nor recreated.
         Dim alreadyGeneratedIndexNames As New Specialized.StringCollection
         Dim indexService As New schemaIndexesService
         Dim indexesDS As New schemaIndexesDataSet
@@ -736,7 +735,8 @@ section5:
             prefix = GetPrefixForIndex(indexRow)
             If prefix = String.Empty Then Continue For
 
-            If Not indexRow.Name.ToLower.Trim.StartsWith(prefix) Then
+            If Not indexRow.Name.ToLower.Trim.StartsWith(prefix.ToLower) Then
+                If alreadyGeneratedIndexNames.Contains(String.Format("{0}_{1}{0}_{2}", indexRow.ObjectName, prefix, indexRow.ColumnName).ToLower) Then Continue For
 
                 scriptBuilder.AppendComment(String.Format("Droping Index [{2}] on [{0}].[{1}]", indexRow.ObjectOwner, indexRow.ObjectName, indexRow.Name))
                 ' The configuration flag chooses between the "DROP INDEX name ON owner.table" form
@@ -805,7 +805,7 @@ section5:
         tmpKeysService.GetAll(schemaKeysDS)
         ' The same self-reference and column-name filter as ReportGenerate applies, and the output
         ' is PRINT text only.
-        If schemaKeysDS.schemaKeys.Count > 0 Then
+        If MyRuleOption.ShouldHaveSameColumnNameInConstraint AndAlso schemaKeysDS.schemaKeys.Count > 0 Then
             For Each tmpRow As schemaKeysDataSet.schemaKeysRow In schemaKeysDS.schemaKeys.Rows
                 If tmpRow.ObjectName.ToLower <> tmpRow.ReferencedTableName.ToLower AndAlso _
                     tmpRow.KeyColumn.ToLower <> tmpRow.ReferencedColumn.ToLower Then
