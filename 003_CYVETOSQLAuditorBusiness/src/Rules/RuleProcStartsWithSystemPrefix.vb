@@ -63,6 +63,16 @@ Namespace Rules
             Return False
         End Function
 
+        Private Function GetSystemPrefixLength(ByVal UserSPName As String) As Integer
+            For Each prefixValue As String In systemPrefixString.Split(","c)
+                prefixValue = prefixValue.Trim
+                If prefixValue <> String.Empty AndAlso UserSPName.Trim.ToLower.StartsWith(prefixValue.ToLower) Then
+                    Return prefixValue.Length
+                End If
+            Next
+            Return 0
+        End Function
+
         Public Overrides Function ReportGenerate() As Common.ReportGenerateResult
 
             Dim CurrentSQLSchemaDatabase As SQLSchemaDatabase = SQLServerCurr.Databases.Current
@@ -111,10 +121,11 @@ Namespace Rules
                         Else
                             arrPrefix = New String() {String.Empty}
                         End If
-                        ' Characters 1 to 3 are dropped, character 4 is upper-cased and the rest
-                        ' is kept. With "sp_getUser" and convention prefix "usp", this gives "usp"
-                        ' + "G" + "etUser" = "uspGetUser".
-                        Dim strNewProcName = arrPrefix(0).Trim + Mid(CurrentSQLSchemaStoredProcedure.Name, 4, 1).ToUpper + Mid(CurrentSQLSchemaStoredProcedure.Name, 5)
+                        ' The matched system prefix is dropped, the next character is upper-cased
+                        ' and the rest is kept. With "sp_getUser" and convention prefix "usp", this
+                        ' gives "usp" + "G" + "etUser" = "uspGetUser".
+                        Dim systemPrefixLength As Integer = GetSystemPrefixLength(CurrentSQLSchemaStoredProcedure.Name)
+                        Dim strNewProcName = arrPrefix(0).Trim + Mid(CurrentSQLSchemaStoredProcedure.Name, systemPrefixLength + 1, 1).ToUpper + Mid(CurrentSQLSchemaStoredProcedure.Name, systemPrefixLength + 2)
 
                         sqlScript.AppendPrintStatement(String.Concat("Renaming stored procedure [", CurrentSQLSchemaStoredProcedure.Name, "] to [", strNewProcName, "]"))
 
