@@ -14,6 +14,7 @@ Namespace Rules
         Inherits SQLAuditorRuleBase
 
         Public Sub New(ByVal pstrRuleID As String)
+            strRuleID = pstrRuleID
         End Sub
 
 #Region " Business Members & Properties "
