@@ -267,7 +267,8 @@ Namespace Rules
         End Function
 
         ''' <summary>
-        ''' Builds the join that ties the table to the trigger's deleted rows. The key columns are
+        ''' Builds the join that ties the table to the trigger's deleted rows, or to its inserted rows
+        ''' when the table has no key. The key columns are
         ''' used when the table has any; otherwise every column except ntext, text and xml is used.
         ''' For key OrderID on Orders the condition is [Orders].[OrderID]=deleted.[OrderID].
         ''' </summary>
@@ -308,7 +309,7 @@ Namespace Rules
                     If Not strNonPKWithInnerJoin = String.Empty Then
                         strNonPKWithInnerJoin += strInner
                     End If
-                    strNonPKWithInnerJoin += String.Format(strWithColumNames, tableCurr.Name, col.Name)
+                    strNonPKWithInnerJoin += String.Format("([{0}].[{1}]=inserted.[{1}] or ([{0}].[{1}] is null and inserted.[{1}] is null))", tableCurr.Name, col.Name)
                 End If
             Next
 
@@ -316,7 +317,7 @@ Namespace Rules
             Dim strTriggerName As String = String.Format("trg_{0}_{1}_Update", tableCurr.Name, LastModifiedColumnName)
 
             ' {0} is the trigger name, {1} the table, {2} the column, {3} the join and {4}
-            ' deleted. Any existing trigger of that name is dropped first, so the script can be
+            ' deleted or inserted. Any existing trigger of that name is dropped first, so the script can be
             ' rerun. GO is needed because CREATE TRIGGER must start its own batch.
             Dim triggerScriptFormat As String = "if exists (select * from dbo.sysobjects where id = object_id(N'[dbo].[{0}]') and OBJECTPROPERTY(id, N'IsTrigger') = 1)" & _
                                                     System.Environment.NewLine & _
@@ -333,7 +334,7 @@ Namespace Rules
             Dim strGeneratedTriggerScript As String
             ' Chooses the key join when any key column was seen, otherwise the join over all
             ' comparable columns.
-            strGeneratedTriggerScript = String.Format(triggerScriptFormat, strTriggerName, tableCurr.Name, LastModifiedColumnName, IIf(areWisePKs, strPKWithInnerJoin, strNonPKWithInnerJoin), strDeleted)
+            strGeneratedTriggerScript = String.Format(triggerScriptFormat, strTriggerName, tableCurr.Name, LastModifiedColumnName, IIf(areWisePKs, strPKWithInnerJoin, strNonPKWithInnerJoin), IIf(areWisePKs, strDeleted, "inserted"))
             Return strGeneratedTriggerScript
         End Function
 
