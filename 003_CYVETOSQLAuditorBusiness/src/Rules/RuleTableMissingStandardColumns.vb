@@ -118,7 +118,7 @@ Namespace Rules
 					columnNameV = column.Name
 					' SQL Server allows only one timestamp column per table, so only the first
 					' matching row is used.
-					Dim row As schemaColumnsDataSet.schemaColumnsRow() = CType(dtTime.Select(String.Format("datatype='{0}' and ObjectType='Table' and ObjectName='{1}'", STR_TIMESTAMP, column.ObjectName)), schemaColumnsDataSet.schemaColumnsRow())
+					Dim row As schemaColumnsDataSet.schemaColumnsRow() = CType(dtTime.Select(String.Format("datatype='{0}' and ObjectType='Table' and ObjectName='{1}'", STR_TIMESTAMP, column.ObjectName.Replace("'", "''"))), schemaColumnsDataSet.schemaColumnsRow())
 					If row.Length > 0 Then
 						' Brackets are trimmed so that [RowVer] and RowVer compare as equal.
 						row(0).Name = row(0).Name.Trim("["c, "]"c)
@@ -160,7 +160,7 @@ Namespace Rules
 				' a skip note is printed instead. In either case an existing timestamp means no
 				' new column is added.
 				If column.Datatype.ToLower = STR_TIMESTAMP Then
-					Dim row As schemaColumnsDataSet.schemaColumnsRow() = CType(dtTime.Select(String.Format("datatype='{0}' and ObjectType='Table' and ObjectName='{1}'", STR_TIMESTAMP, column.ObjectName)), schemaColumnsDataSet.schemaColumnsRow())
+					Dim row As schemaColumnsDataSet.schemaColumnsRow() = CType(dtTime.Select(String.Format("datatype='{0}' and ObjectType='Table' and ObjectName='{1}'", STR_TIMESTAMP, column.ObjectName.Replace("'", "''"))), schemaColumnsDataSet.schemaColumnsRow())
 
 					If row.Length > 0 Then
 						row(0).Name = row(0).Name.Trim("["c, "]"c)
@@ -184,7 +184,7 @@ Namespace Rules
 					' A non-timestamp column that already exists by name on the table is treated
 					' as a datatype change. Its defaults are dropped before the ALTER and
 					' recreated after it.
-					Dim row As schemaColumnsDataSet.schemaColumnsRow() = CType(dtTime.Select(String.Format("Name='{0}' and ObjectName='{1}'", column.Name, column.ObjectName)), schemaColumnsDataSet.schemaColumnsRow())
+					Dim row As schemaColumnsDataSet.schemaColumnsRow() = CType(dtTime.Select(String.Format("Name='{0}' and ObjectName='{1}'", column.Name.Replace("'", "''"), column.ObjectName.Replace("'", "''"))), schemaColumnsDataSet.schemaColumnsRow())
 					If row.Length > 0 Then
 						script.AppendComment(String.Format("Change datatype for '{0}' from {1} to {2}", column.Name, row(0).Datatype, column.Datatype))
 						Dim dropDefaultIndex As Integer = 0
