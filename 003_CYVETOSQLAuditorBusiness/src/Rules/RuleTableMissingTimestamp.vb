@@ -88,12 +88,13 @@ Public Class RuleTableMissingTimestamp
             'In CASE only 1 table is selected (Right Click > Execute) -> generate script for this column only
             If pstrTableName <> String.Empty Then
                 ' Under Option Compare Text this name match ignores case. In single-table mode the
-                ' datatype check is skipped, so the named table gets an ALTER even if it already
-                ' has a timestamp column.
+                ' named table still gets the datatype check below.
                 If objTable.Name <> pstrTableName Then
                     blnAddTimeStamp = False
                 End If
-            Else
+            End If
+
+            If blnAddTimeStamp = True Then
 
                 'Check if table DB has already included 1 column with datatype timestamp or not
                 'If true -> do not add this column
@@ -117,9 +118,9 @@ Public Class RuleTableMissingTimestamp
                 strScript.Append("ALTER TABLE [" & objTable.Name & "]")
                 strScript.AppendNewLine()
                 ' For table Orders and a configured name RowVer, this emits "ALTER TABLE [Orders]"
-                ' followed by a tab-indented "ADD RowVer timestamp NOT NULL". The column name is
-                ' not bracketed.
-                strScript.Append(vbTab & "ADD " & strColumnName & " timestamp NOT NULL")
+                ' followed by a tab-indented "ADD [RowVer] timestamp NOT NULL". The column name is
+                ' bracketed.
+                strScript.Append(vbTab & "ADD [" & Replace(strColumnName, "]", "]]") & "] timestamp NOT NULL")
                 strScript.AppendNewLine(2)
                 intCount += 1
             End If
@@ -150,6 +151,7 @@ Public Class RuleTableMissingTimestamp
     Public Overrides Function ReportGenerate() As ReportGenerateResult
         Dim objDatabase As SQLSchemaDatabase = SQLServerCurr.Databases.Current
         Dim blnAddTimeStamp As Boolean
+        Dim intCount As Integer = 0
 
         If objDatabase Is Nothing Then Return New ReportGenerateResult(0)
 
@@ -179,10 +181,12 @@ Public Class RuleTableMissingTimestamp
 
                 ' Each offending table causes its own separate insert.
                 clsLocalDataHandling.ModifyDataInAccessDB(cstrSQL, CommandType.Text)
+                intCount += 1
             End If
 
         Next
 
+        Return New ReportGenerateResult(intCount)
 
     End Function
 
