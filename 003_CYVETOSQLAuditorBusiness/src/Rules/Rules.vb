@@ -468,7 +468,7 @@ Namespace Rules
 
             Finally
                 ' Both the reader and the connection are closed even if building the text fails.
-                reader.Close()
+                If Not reader Is Nothing Then reader.Close()
                 cnn.Close()
             End Try
 
