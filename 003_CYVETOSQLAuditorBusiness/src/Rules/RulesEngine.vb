@@ -288,13 +288,14 @@ Namespace Rules
                 End If
             Else
                 ' Other errors show a message box and reach no Return, so the function yields the
-                ' Boolean default False and processing continues; errorMsg is not assigned on this
-                ' path, so the rule's summary stays empty.
+                ' Boolean default False and processing continues; errorMsg then takes the
+                ' exception message, which becomes the rule's summary.
                 If ex Is Nothing Then
                     SqlAuditorMessageBox.ShowError(errorMsg & ", NULL Exception!?")
                 Else
                     SqlAuditorMessageBox.ShowError(errorMsg & "," & ex.Message)
                 End If
+                errorMsg = strMessage
             End If
         End Function
         Private Function GenerateErrorMessage(ByVal ex As Exception) As String
