@@ -62,8 +62,8 @@ Namespace Schema
         Protected mbolIs_RowGUID As Boolean
         Protected mbolKey As Boolean
         ''' <summary>
-        ''' Character or byte length, written as-is inside parentheses for the binary and character
-        ''' types.
+        ''' Character or byte length, written inside parentheses for the binary and character
+        ''' types; -1 is written as max.
         ''' </summary>
         Protected mintLength As Int32
         Protected mstrName As String
@@ -469,11 +469,15 @@ Namespace Schema
                                 sqlBuilder.Append("(" & mintPrecision & ")")
                             End If
 
-                        ' Length is written whatever its value: a length of 50 on nvarchar gives
-                        ' nvarchar(50).
+                        ' Length is written as stored, except -1 which is written as max: a length
+                        ' of 50 on nvarchar gives nvarchar(50).
                         Case "binary", "varbinary", "char", "nchar", "varchar", "nvarchar"
                             ' Add "( length | max )" if it exists
-                            sqlBuilder.Append("(" & mintLength & ")")
+                            If mintLength = -1 Then
+                                sqlBuilder.Append("(max)")
+                            Else
+                                sqlBuilder.Append("(" & mintLength & ")")
+                            End If
 
                         Case "smallint", "tinyint"
                         Case "int"
