@@ -208,7 +208,7 @@ Namespace Schema
         ''' </summary>
         Public Function Add(ByVal column As SQLSchemaColumn) As Integer
             CheckSchemaLoaded()
-            maylColumn.Add(column)
+            Return maylColumn.Add(column)
         End Function
 
         ''' <summary>
@@ -216,7 +216,7 @@ Namespace Schema
         ''' </summary>
         Private Function System_Collections_IList_Add(ByVal value As Object) As Integer Implements IList.Add
             CheckSchemaLoaded()
-            maylColumn.Add(value)
+            Return maylColumn.Add(value)
         End Function
 
         Public Sub Clear() Implements IList.Clear
