@@ -122,6 +122,8 @@ Namespace Schema
                 mstrSchemaSourceSQL & "] WHERE [TableName]='" & Replace(mstrTableNameOwner, "'", "''") & _
                 "' ORDER BY [ConstraintName]")
 
+                Try
+
                 Dim objConstraint As SQLSchemaConstraint
 
                 ' Clearing first keeps a repeated load from appending a second copy of every row.
@@ -158,7 +160,9 @@ Namespace Schema
                     maylConstraint.Add(objConstraint)
                 Loop
 
+                Finally
                 objDataReader.Close()
+                End Try
 
                 ' Both flags are set only after every row has been read and the reader closed.
                 mbolIsSchemaLoaded = True
