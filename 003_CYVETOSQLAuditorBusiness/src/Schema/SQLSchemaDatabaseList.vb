@@ -143,7 +143,9 @@ Namespace Schema
                 Dim objDatabase As SQLSchemaDatabase
 
                 maylDatabase.Clear()
+                mdbCurrent = Nothing
 
+                Try
                 Do While objDataReader.Read()
 
                     ' Each row becomes a new SQLSchemaDatabase. Its constructor builds its name
@@ -209,7 +211,9 @@ Namespace Schema
 
                 Loop
 
+                Finally
                 objDataReader.Close()
+                End Try
 
                 ' The list counts as loaded only once every row has been read.
                 mbolIsSchemaLoaded = True
