@@ -137,6 +137,7 @@ Namespace Schema
                 End If
 
                 objDataReader = .GetSchemaDataReader(mstrSchemaSourceSQL)
+                Try
                 ' Clearing before the loop keeps a reload from duplicating entries.
                 maylDefault.Clear()
 
@@ -178,7 +179,9 @@ Namespace Schema
 
                 Loop
 
+                Finally
                 objDataReader.Close()
+                End Try
 
                 mbolIsSchemaLoaded = True
                 mbolIsSchemaCurrent = True
