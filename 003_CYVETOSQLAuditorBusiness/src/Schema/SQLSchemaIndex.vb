@@ -394,9 +394,9 @@ Namespace Schema
                     ' The ON clause is always written, using whatever is in mstrFileGroup.
                     sql.Append(vbTab + "ON [" + mstrFileGroup + "] ")
                 Case SQLScriptType.Drop
-                    ' Primary keys and unique indexes are removed with ALTER TABLE ... DROP
+                    ' Primary keys and unique constraints are removed with ALTER TABLE ... DROP
                     ' CONSTRAINT; anything else uses DROP INDEX.
-                    If mbolIsPrimaryKey Or mbolIsUniqueIndex Then
+                    If mbolIsPrimaryKey Or mbolIsUniqueConstraint Then
                         sql.Append("ALTER TABLE [" + mstrObjectOwner + "].[" + mstrObjectName + "]" + Environment.NewLine + vbTab + "DROP CONSTRAINT ")
 
                     Else
@@ -514,8 +514,9 @@ Namespace Schema
                         cmdSQLServer.CommandText = strCommandText
 
                         ' If the table count fails, the error is shown and the loop carries on
-                        ' with whatever is in IntRecCount. Failures in the later queries end the
+                        ' with a count of 0. Failures in the later queries end the
                         ' method instead.
+                        IntRecCount = 0
                         Try
                             IntRecCount = Convert.ToInt32(cmdSQLServer.ExecuteScalar())
                         Catch sqlExc As SqlClient.SqlException
@@ -552,6 +553,7 @@ Namespace Schema
                     ' The type is read again without lower-casing. Under Option Compare Text the
                     ' comparisons below ignore case anyway.
                     strDataType = CStr(dtrColumn("DataType"))
+                    IntEmptyNotNULLStringCount = 0
 
                     ' Only character types get a blank count. The comparison with '' never matches
                     ' NULL values, so this counts empty or all-space values that are not NULL.
@@ -616,7 +618,7 @@ Namespace Schema
                         ' The update matches on owner, table and column name. If no row matches,
                         ' IntRowsAffected is 0 and no error is raised.
                         IntRowsAffected = cmdAccessUpdate.ExecuteNonQuery()
-                    Catch sqlExc As SqlClient.SqlException
+                    Catch sqlExc As OleDbException
                         SqlAuditorMessageBox.ShowErrorMsg(ERR_STATS_LOAD, sqlExc, True)
                         'return the boolean flag of success or failure, also take into account if an error had happened
                         Return bolEverythingOk
