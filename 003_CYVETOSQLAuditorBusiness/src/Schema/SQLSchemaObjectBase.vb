@@ -88,6 +88,9 @@ Public Class SQLSchemaObjectBase
       ' An OLE DB failure is published through the Exception Management block and not rethrown.
       ExceptionManager.Publish(ex)
     Finally
+      If objOledbReader Is Nothing Then
+        objOleDbConnection.Close()
+      End If
     End Try
     Return objOledbReader
   End Function
@@ -138,9 +141,9 @@ Public Class SQLSchemaObjectBase
 
     Dim i As Integer = 0
     charArray = strScript.ToCharArray
-    While i < charArray.Length - 2
+    While i < charArray.Length
       sCurrentEnd = charArray(i)
-      sNextEnd = charArray(i + 1)
+      sNextEnd = If(i + 1 < charArray.Length, charArray(i + 1), ChrW(0))
 
       ' --------------------------------------
       ' Check if we are in a comment
@@ -311,11 +314,11 @@ Public Class SQLSchemaObjectBase
     ' Any type other than Proc or Trigger uses the VIEW pattern. The trigger pattern has no owner
     ' group, so owner replacement leaves trigger scripts unchanged.
     If objectType = DatabaseObjectType.Proc Then
-      regexStr = "\bCREATE\s+PROC(?:EDURE)?\s+(?:(?:\[|"")?(?<owner>[^""\]\r\n]+)(?:""|\])?\.)?(?:(?:\[|"")?(?<procname>[^""\]\s\r\n]+)(?:""|\])?)(?:\s+|\n+|\r+)?"
+      regexStr = "\bCREATE\s+PROC(?:EDURE)?\s+(?:(?:\[(?<owner>[^\]\r\n]+)\]|""(?<owner>[^""\r\n]+)""|(?<owner>[^""\]\s.]+))\.)?(?:(?:\[|"")?(?<procname>[^""\]\s\r\n]+)(?:""|\])?)(?:\s+|\n+|\r+)?"
     ElseIf objectType = DatabaseObjectType.Trigger Then
       regexStr = "\bCREATE\s+TRIGGER\s+(?:(?:\[|"")?(?:""|\])?\.)?(?:(?:\[|"")?(?<procname>[^""\]\s\r\n]+)(?:""|\])?)(?:\s+|\n+|\r+)"
     Else       'objectType = DatabaseObjectType.View
-      regexStr = "\bCREATE\s+VIEW\s+(?:(?:\[|"")?(?<owner>[^""\]\r\n]+)(?:""|\])?\.)?(?:(?:\[|"")?(?<procname>[^""\]\s\r\n]+)(?:""|\])?)(?:\s+|\n+|\r+)"
+      regexStr = "\bCREATE\s+VIEW\s+(?:(?:\[(?<owner>[^\]\r\n]+)\]|""(?<owner>[^""\r\n]+)""|(?<owner>[^""\]\s.]+))\.)?(?:(?:\[|"")?(?<procname>[^""\]\s\r\n]+)(?:""|\])?)(?:\s+|\n+|\r+)"
     End If
     Dim regexObj As New Regex(regexStr, RegexOptions.IgnoreCase)
 
