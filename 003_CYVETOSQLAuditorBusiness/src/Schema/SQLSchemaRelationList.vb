@@ -152,6 +152,7 @@ Namespace Schema
             '// Loop through the datareader creating schema objects
             '//
             Dim relation As SQLSchemaRelation
+            Try
             While drData.Read
                 ' Each relation gets its own pair of column queries built from the constants, so
                 ' it can read its column lists from the store later without this reader.
@@ -173,7 +174,9 @@ Namespace Schema
                 relation.IsDeleteCascade = Convert.ToBoolean(drData("IsDeleteCascade"))
                 maylRelation.Add(relation)
             End While
+            Finally
             drData.Close()
+            End Try
 
             ' The flags are set only after the reader closes, so an exception while reading skips
             ' them.
