@@ -73,6 +73,7 @@ Namespace Schema
             '// Loop through the datareader creating schema objects
             '//
             Dim rule As SQLSchemaRule
+            Try
             While drData.Read
                 rule = New SQLSchemaRule(mstrSchemaSourceConnectionString)
                 ' A DBNull CreateDate makes Convert.ToDateTime throw, which ends the load before
@@ -86,7 +87,9 @@ Namespace Schema
                 rule.Text = Convert.ToString(drData("Text"))
                 maylRule.Add(rule)
             End While
-            drData.Close()
+            Finally
+                drData.Close()
+            End Try
 
             mbolIsSchemaLoaded = True
             mbolIsSchemaCurrent = True
