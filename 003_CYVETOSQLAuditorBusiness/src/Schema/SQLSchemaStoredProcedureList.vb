@@ -72,6 +72,7 @@ Namespace Schema
             maylStoredProcedure.Clear()
 
             Dim SchemaStoredProcedure As SQLSchemaStoredProcedure
+            Try
             While drData.Read
                 SchemaStoredProcedure = New SQLSchemaStoredProcedure(mstrSchemaSourceConnectionString)
                 SchemaStoredProcedure.ID = Convert.ToInt32(drData("ID"))
@@ -91,7 +92,9 @@ Namespace Schema
                 SchemaStoredProcedure.SQLScript = Convert.ToString(drData("SQLScript"))
                 maylStoredProcedure.Add(SchemaStoredProcedure)
             End While
-            drData.Close()
+            Finally
+                drData.Close()
+            End Try
 
             mbolIsSchemaLoaded = True
             mbolIsSchemaCurrent = True
