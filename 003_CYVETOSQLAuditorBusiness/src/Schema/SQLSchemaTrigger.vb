@@ -1,6 +1,7 @@
 Option Compare Text
 
 Imports System.Text
+Imports System.Text.RegularExpressions
 Imports CYVETO.SQLAuditor.Common
 
 Namespace Schema
@@ -193,11 +194,20 @@ Namespace Schema
         End Function
 
         ''' <summary>
-        ''' Passes the same four values to ReplaceObjectName as the overload above, so it returns
-        ''' the same text whatever owner or object type is supplied.
+        ''' Passes the same four values to ReplaceObjectName as the overload above, then rewrites
+        ''' the trigger header with CREATE or ALTER and the owner-qualified name.
         ''' </summary>
         Protected Function UpdateSQLScript(ByVal pScriptType As SQLScriptType, ByVal strOwner As String, ByVal pDatabaseObjectType As DatabaseObjectType) As String
-            Return (ReplaceObjectName(DatabaseObjectType.Trigger, mstrSQLScript, NameInSQLScript, Name))
+            Dim strKeyword As String = "CREATE"
+            If pScriptType = SQLScriptType.Alter Then strKeyword = "ALTER"
+            Return (SetTriggerHeader(ReplaceObjectName(DatabaseObjectType.Trigger, mstrSQLScript, NameInSQLScript, Name), strKeyword, strOwner))
+        End Function
+
+        Private Function SetTriggerHeader(ByVal strSQL As String, ByVal strKeyword As String, ByVal strOwner As String) As String
+            Dim strTarget As String = "[" & Name & "]"
+            If strOwner <> "" Then strTarget = "[" & strOwner & "]." & strTarget
+            Dim objHeader As New Regex("\bCREATE\s+TRIGGER\s+(?:(?:\[[^\]]+\]|\w+)\s*\.\s*)?(?:\[[^\]]+\]|\w+)", RegexOptions.IgnoreCase)
+            Return objHeader.Replace(strSQL, (strKeyword & " TRIGGER " & strTarget).Replace("$", "$$"), 1)
         End Function
 
         ''' <summary>
@@ -220,15 +230,15 @@ Namespace Schema
 
             Select Case scriptType
                 ' Create and Alter make the same UpdateSQLScript call apart from the script type,
-                ' which UpdateSQLScript does not use, so both produce identical text.
+                ' which selects the CREATE or ALTER keyword of the trigger header.
                 Case SQLScriptType.Create
                     objTriggerScript.Append(UpdateSQLScript(SQLScriptType.Create, Me.mstrOwner, DatabaseObjectType.Trigger))
                 Case SQLScriptType.Alter
                     objTriggerScript.Append(UpdateSQLScript(SQLScriptType.Alter, Me.mstrOwner, DatabaseObjectType.Trigger))
                 Case SQLScriptType.Drop
-                    ' Drop uses the bare bracketed name with no owner; a trigger named trgAudit
-                    ' gives a line break, "DROP TRIGGER [trgAudit]" and another line break.
-                    objTriggerScript.Append(Environment.NewLine & "DROP TRIGGER [" & mstrName & "]" & Environment.NewLine)
+                    ' Drop qualifies the name with the owner; trigger trgAudit of dbo gives a line
+                    ' break, "DROP TRIGGER [dbo].[trgAudit]" and another line break.
+                    objTriggerScript.Append(Environment.NewLine & "DROP TRIGGER [" & mstrOwner & "].[" & mstrName & "]" & Environment.NewLine)
             End Select
 
             ' Two line breaks are appended for every script type, so scripts joined one after
@@ -242,8 +252,7 @@ Namespace Schema
 
         ''' <summary>
         ''' Same steps as the overload above with strOwner passed in place of mstrOwner;
-        ''' UpdateSQLScript ignores the owner and Drop uses only mstrName, so the output equals the
-        ''' first overload's.
+        ''' UpdateSQLScript and Drop qualify the trigger name with that owner.
         ''' </summary>
         Public Overloads Function Script(ByVal scriptType As SQLScriptType, ByVal strOwner As String) As String
 
@@ -263,7 +272,7 @@ Namespace Schema
                 Case SQLScriptType.Alter
                     objTriggerScript.Append(UpdateSQLScript(SQLScriptType.Alter, strOwner, DatabaseObjectType.Trigger))
                 Case SQLScriptType.Drop
-                    objTriggerScript.Append(Environment.NewLine & "DROP TRIGGER [" & mstrName & "]" & Environment.NewLine)
+                    objTriggerScript.Append(Environment.NewLine & "DROP TRIGGER [" & strOwner & "].[" & mstrName & "]" & Environment.NewLine)
             End Select
 
             objTriggerScript.Append(Environment.NewLine & Environment.NewLine)
