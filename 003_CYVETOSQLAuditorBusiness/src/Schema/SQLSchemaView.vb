@@ -190,9 +190,9 @@ Namespace Schema
                 Case SQLScriptType.Alter
                     objViewScript.Append(UpdateSQLScript(SQLScriptType.Alter, strOwner, DatabaseObjectType.View))
                 Case SQLScriptType.Drop
-                    ' This drop leaves the owner out, so vwOrders gives "DROP VIEW [vwOrders]"
-                    ' whatever strOwner is.
-                    objViewScript.Append(Environment.NewLine & "DROP VIEW [" & mstrName & "]" & Environment.NewLine)
+                    ' This drop qualifies the view with strOwner, so owner dbo and vwOrders give
+                    ' "DROP VIEW [dbo].[vwOrders]".
+                    objViewScript.Append(Environment.NewLine & "DROP VIEW [" & strOwner & "].[" & mstrName & "]" & Environment.NewLine)
             End Select
 
             objViewScript.Append(Environment.NewLine & Environment.NewLine)
