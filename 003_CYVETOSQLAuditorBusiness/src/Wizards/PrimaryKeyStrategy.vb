@@ -53,10 +53,10 @@ Namespace Wizards
 				If recordCount = 0 Then
 					uniquePercentage = 100
 				Else
-					' CInt rounds the Double result, so 1,999 unique values in 2,000 rows give
-					' 99.95, which rounds to 100 and is marked as a candidate even though one
-					' value repeats.
+					' CInt rounds the Double result; a column with a repeated value stays below 100,
+					' so 1,999 unique values in 2,000 rows give 99 and are not marked as a candidate.
 					uniquePercentage = CInt(uniqueCount/recordCount*100)
+					If uniquePercentage = 100 AndAlso uniqueCount < recordCount Then uniquePercentage = 99
 				End If
 
 				If uniquePercentage = 100 Then
