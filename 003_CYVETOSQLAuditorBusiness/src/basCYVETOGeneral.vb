@@ -373,10 +373,12 @@ Public Module basCYVETOGeneral
 #Region " Form/ Control Functions "
 
     Public Sub DrawFrameBorderLine(ByRef e As PaintEventArgs, ByVal pntStart As Point, ByVal pntEnd As Point)
-        Dim penDark As New Pen(Color.FromKnownColor(KnownColor.ControlDark), 2)
-        e.Graphics.DrawLine(penDark, pntStart, pntEnd)
-        Dim penLight As New Pen(Color.FromKnownColor(KnownColor.ControlLightLight), 1)
-        e.Graphics.DrawLine(penLight, pntStart, pntEnd)
+        Using penDark As New Pen(Color.FromKnownColor(KnownColor.ControlDark), 2)
+            e.Graphics.DrawLine(penDark, pntStart, pntEnd)
+        End Using
+        Using penLight As New Pen(Color.FromKnownColor(KnownColor.ControlLightLight), 1)
+            e.Graphics.DrawLine(penLight, pntStart, pntEnd)
+        End Using
     End Sub
 
     Public Sub SetFormLocationSize(ByRef formCurrent As Form, ByVal nameFormGroup As String)
@@ -478,11 +480,12 @@ Public Module basCYVETOGeneral
 
                 ' incase new monitor is plug, use -> origin coords of prevous screen and current size
 
-                If (intPointNow.X + intSizeNow.Width > Screen.PrimaryScreen.Bounds.Width) Then
-                    intSizeNow.Width = Screen.PrimaryScreen.Bounds.Width - intPointNow.X
+                Dim rctScreen As Rectangle = Screen.FromPoint(intPointNow).Bounds
+                If (intPointNow.X + intSizeNow.Width > rctScreen.Right) AndAlso (intPointNow.X < rctScreen.Right) Then
+                    intSizeNow.Width = rctScreen.Right - intPointNow.X
                 End If
-                If (intPointNow.Y + intSizeNow.Height > Screen.PrimaryScreen.Bounds.Height) Then
-                    intSizeNow.Height = Screen.PrimaryScreen.Bounds.Height - intPointNow.Y
+                If (intPointNow.Y + intSizeNow.Height > rctScreen.Bottom) AndAlso (intPointNow.Y < rctScreen.Bottom) Then
+                    intSizeNow.Height = rctScreen.Bottom - intPointNow.Y
                 End If
 
                 formCurrent.Size = intSizeNow
