@@ -65,7 +65,9 @@ Partial Public Module clsLocalDataHandling
             cnn.Open()
             ' After trimming, only the text "0" yields False; "1", "yes" or " 1 " all yield True,
             ' and " 0 " yields False because of the Trim.
-            Return Not CStr(cmd.ExecuteScalar).Trim = "0"
+            Dim objValue As Object = cmd.ExecuteScalar
+            If objValue Is Nothing Then Return True
+            Return Not CStr(objValue).Trim = "0"
         Catch ex As InvalidCastException
             ' A DBNull value cannot be converted by CStr and raises InvalidCastException, which is
             ' read as allowed.
@@ -192,6 +194,7 @@ Partial Public Module clsLocalDataHandling
             dap.UpdateCommand = cmb.GetUpdateCommand
             dap.InsertCommand = cmb.GetInsertCommand
             dap.Update(dtbSchemaDatabases)
+            Return True
 
         Finally
             If cnnWorkDB.State = ConnectionState.Open Then cnnWorkDB.Close()
@@ -599,7 +602,7 @@ Partial Public Module clsLocalDataHandling
         Dim objResultCount As Object = GetScalarFromAccessDBParameterized(strCountCmd, strRuleSQLID, pstrServerVersion)
 
         ' check return value, set return value accordingly.
-        If objResultCount Is Nothing Or CStr(objResultCount) = String.Empty Then
+        If objResultCount Is Nothing OrElse IsDBNull(objResultCount) OrElse CStr(objResultCount) = String.Empty Then
             '  get default for all database versions
             Dim strCmd As String = "SELECT SQLStatement FROM tblRuleSQL WHERE RuleSQLID = ? AND (ServerVersion = '8' or ServerVersion='All')"
             ' If several rows match the fallback, ExecuteScalar returns the first one the query
@@ -862,6 +865,7 @@ Partial Public Module clsLocalDataHandling
             ' Only rows in Added state are inserted; rows loaded by Fill are unchanged and are not
             ' written back.
             dapAccess.Update(dtbKeySQLUnique)
+            Return True
 
         Catch ex As OleDbException
             ' An OleDbException is rethrown as ApplicationException carrying the full exception
