@@ -19,6 +19,7 @@ Partial Public Module clsLocalDataHandling
 
     Public Function UpdatedStandardProcDescription(ByVal strDescription As String) As Boolean
         Common.Configuration.StandardProcDescription = strDescription
+        Return True
     End Function
 
     Public Function GetStandardProcDescriptionRegex() As String
