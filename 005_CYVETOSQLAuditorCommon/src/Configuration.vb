@@ -1040,22 +1040,24 @@ Public Class Configuration
     End Property
 
     ''' <summary>
-    ''' When nothing is stored, the getter adds "paid" to the shared default list and returns
-    ''' that same list object. A caller that changes the returned list therefore changes what
+    ''' When nothing is stored, the getter makes sure the shared default list holds "paid" and
+    ''' returns that same list object. A caller that changes the returned list therefore changes what
     ''' later fallback reads return.
     ''' </summary>
     Public Shared Property ExWordsEndWithId() As ArrayList
         Set(ByVal Value As ArrayList)
-            SetConfigurationValue(EConfigurationFields.ExWordsEndWithId.ToString(), Value)
+            SetConfigurationValue(EConfigurationFields.ExWordsEndWithId.ToString(), String.Join(",", DirectCast(Value.ToArray(GetType(String)), String())))
         End Set
         Get
             Dim o As Object = GetConfigurationValue(EConfigurationFields.ExWordsEndWithId.ToString())
             If IsNullObject(o) Then
-                ExWordsEndWithIdDefaultValue.Add("paid")
+                If Not ExWordsEndWithIdDefaultValue.Contains("paid") Then
+                    ExWordsEndWithIdDefaultValue.Add("paid")
+                End If
                 Return ExWordsEndWithIdDefaultValue
             Else
 
-                Return CType(o, ArrayList)
+                Return New ArrayList(CStr(o).Split(","c))
             End If
         End Get
     End Property
