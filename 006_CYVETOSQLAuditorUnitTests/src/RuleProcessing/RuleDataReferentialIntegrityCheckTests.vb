@@ -80,6 +80,8 @@ Public Class RuleDataReferentialIntegrityCheckTests
             If Not Configuration.HasRefreshSchemaForSampleDatabase Then
                 Console.WriteLine("Didn't Refresh sample database schema. (Exception)")
                 Assert.Ignore()
+            Else
+                Throw
             End If
 
         Finally
