@@ -31,6 +31,7 @@ Public Class SchemaIndexTests
                 Console.WriteLine("Didn't Refresh sample database schema. (Exception)")
                 Assert.Ignore()
             End If
+            Throw
         Finally
             WorkingDatabaseSettings.CnnString = tempWorkDBCNNStr
         End Try
