@@ -80,9 +80,9 @@ Public Class Z_1
             ' The empty server argument asks CreateObject for a local instance.
             Dim SQLDMOApp As Object = CreateObject("SQLDMO.Application", "")
         Catch ex As Exception
-            ' Any creation failure becomes one fixed message; the inner exception attached is
-            ' the original's InnerException, which may be Nothing.
-            Throw New Exception("SQLDMO is not installed on this computer or has been crashed", ex.InnerException)
+            ' Any creation failure becomes one fixed message; the original exception is
+            ' attached as the inner exception.
+            Throw New Exception("SQLDMO is not installed on this computer or has been crashed", ex)
         End Try
         ' Only reached when creation succeeded, so this function never returns False.
         Return True
@@ -684,6 +684,7 @@ Public Class Z_1
             End Try
 
             ' does database exists
+            Dim DmoClosed As Boolean = False
             Try
 
                 ' Looking up a name that is not on the server throws, and the Catch below
@@ -692,9 +693,10 @@ Public Class Z_1
                 ' credentials it is given.
                 Select Case .Databases.Item(DatabaseName).CompatibilityLevel
 
-                    ' Level 60 matches an empty case: no processor runs, the connection is not
-                    ' closed here, and the caller receives the schema with no rows.
+                    ' Level 60, like level 65, is not processed and raises the same error.
                     Case SQLDMO.SQLDMO_COMP_LEVEL_TYPE.SQLDMOCompLvl_60
+
+                        Throw New Exception("Database  " & DatabaseName & " is not a version 7, 2000 or 2005 database ")
 
                     Case SQLDMO.SQLDMO_COMP_LEVEL_TYPE.SQLDMOCompLvl_65
 
@@ -708,6 +710,7 @@ Public Class Z_1
 
                         ' disconnect from server
                         .Close()
+                        DmoClosed = True
                         ' Level 70 goes to MS_SQL_7 with the same dataset, server, database
                         ' and credentials.
                         Dim On7server As New MS_SQL_7
@@ -717,6 +720,7 @@ Public Class Z_1
 
                         ' disconnect from server
                         .Close()
+                        DmoClosed = True
                         ' Level 80 goes to MS_SQL_2000.
                         Dim On2000server As New MS_SQL_2000
                         Dim ValueonDb As Boolean = On2000server.ProcessDB(LocalDataset, DatabaseServerName, DatabaseName, UserID, Password)
@@ -725,6 +729,7 @@ Public Class Z_1
                     Case Else
                         ' disconnect from server
                         .Close()
+                        DmoClosed = True
                         Dim On2000server As New MS_SQL_2000
                         Dim ValueonDb As Boolean = On2000server.ProcessDB(LocalDataset, DatabaseServerName, DatabaseName, UserID, Password)
 
@@ -732,10 +737,11 @@ Public Class Z_1
 
 
             Catch ex As Exception
+                If Not DmoClosed Then .Close()
                 ' Exceptions from the processors land here as well and carry the same "does
-                ' not exist" wording, followed by their own message; the inner exception
-                ' attached is the original's InnerException.
-                Throw New Exception("Database  " & DatabaseName & " does not exist on this server " & DatabaseServerName & vbCrLf & ex.Message, ex.InnerException)
+                ' not exist" wording, followed by their own message; the original exception is
+                ' attached as the inner exception.
+                Throw New Exception("Database  " & DatabaseName & " does not exist on this server " & DatabaseServerName & vbCrLf & ex.Message, ex)
             End Try
 
         End With
