@@ -59,14 +59,14 @@ Friend Class MS_SQL_2000
                     ' Rethrows with the server name prepended to the driver message, so the caller
                     ' can tell which server failed. Only the original exception's InnerException
                     ' is chained, not the original exception itself.
-                    Throw New Exception("Failed to login to Server " & DatabaseServerName & vbCrLf & exp.Message, exp.InnerException)
+                    Throw New Exception("Failed to login to Server " & DatabaseServerName & vbCrLf & exp.Message, exp)
                 End Try ' end connect to server 
             Else
                 SQLServer.LoginSecure = True
                 Try
                     SQLServer.Connect(DatabaseServerName)
                 Catch exp As Exception
-                    Throw New Exception("Failed to login to Server " & DatabaseServerName & vbCrLf & exp.Message, exp.InnerException)
+                    Throw New Exception("Failed to login to Server " & DatabaseServerName & vbCrLf & exp.Message, exp)
                 End Try
             End If ' end connect to server    
             ' Doubles as the running success flag for the whole chain: each step's Boolean result

@@ -34,14 +34,14 @@ Friend Class MS_SQL_7
                     ' A connection failure is rethrown with the server name and the original
                     ' message joined by a newline, so the caller sees which server refused the
                     ' login.
-                    Throw New Exception("Failed to login to Server " & DatabaseServerName & vbNewLine & ex.Message, ex.InnerException)
+                    Throw New Exception("Failed to login to Server " & DatabaseServerName & vbNewLine & ex.Message, ex)
                 End Try
             Else
                 Server.LoginSecure = True
                 Try
                     Server.Connect(DatabaseServerName)
                 Catch ex As Exception
-                    Throw New Exception("Failed to login to Server " & DatabaseServerName & vbNewLine & ex.Message, ex.InnerException)
+                    Throw New Exception("Failed to login to Server " & DatabaseServerName & vbNewLine & ex.Message, ex)
                 End Try
             End If
 
