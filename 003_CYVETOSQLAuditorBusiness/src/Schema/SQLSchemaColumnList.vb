@@ -106,6 +106,7 @@ Namespace Schema
             sdrSchema = GetSchemaDataReader(mstrSchemaSourceSQL)
 
             maylColumn.Clear()
+            Try
             Do While sdrSchema.Read()
                 schemaColumn = New SQLSchemaColumn(mstrSchemaSourceConnectionString)
 
@@ -154,7 +155,9 @@ Namespace Schema
                 maylColumn.Add(schemaColumn)
             Loop
 
+            Finally
             sdrSchema.Close()
+            End Try
 
             mbolIsSchemaLoaded = True
             mbolIsSchemaCurrent = True

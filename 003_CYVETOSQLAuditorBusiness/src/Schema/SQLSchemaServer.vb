@@ -243,6 +243,7 @@ Namespace Schema
             Dim drData As OleDbDataReader = GetSchemaDataReader("SELECT * FROM [" & mstrSchemaSourceSQL & "]")
             ' Only the first row is read. An empty result leaves the fields at their starting
             ' values, but the child lists are still created and the flags are still set.
+            Try
             If drData.Read Then
                 mstrServerName = Convert.ToString(drData("ServerName"))
                 mstrCollation = Convert.ToString(drData("Collation"))
@@ -254,7 +255,9 @@ Namespace Schema
                     mintNumLicenses = Convert.ToInt32(drData("NumLicenses"))
                 End If
             End If
+            Finally
             drData.Close()
+            End Try
 
             '//
             '// Create Child Collections

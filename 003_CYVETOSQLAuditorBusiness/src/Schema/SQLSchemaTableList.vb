@@ -93,6 +93,7 @@ Namespace Schema
 			' duplicates.
 			maylTable.Clear()
 
+			Try
 			While dr.Read
 
 				' Each table receives this list's connection string and ParentDatabase, so it
@@ -117,7 +118,9 @@ Namespace Schema
 
 			End While
 
+			Finally
 			dr.Close()
+			End Try
 
 			mbolIsSchemaLoaded = True
 			mbolIsSchemaCurrent = True

@@ -77,6 +77,7 @@ Namespace Schema
 			' Cleared first so that a reload replaces the triggers instead of appending copies.
 			maylTrigger.Clear()
 
+			Try
 			While dr.Read
 
 				objTrigger = New SQLSchemaTrigger(mstrSchemaSourceConnectionString)
@@ -106,7 +107,9 @@ Namespace Schema
 
 			End While
 
+			Finally
 			dr.Close()
+			End Try
 
 			' Both flags are set only after every row has been read and the reader has been
 			' closed.

@@ -76,6 +76,7 @@ Namespace Schema
 			' Cleared before reading, so a reload replaces the views instead of appending copies.
 			maylView.Clear()
 
+			Try
 			While dr.Read
 
 				objView = New SQLSchemaView(mstrSchemaSourceConnectionString)
@@ -102,7 +103,9 @@ Namespace Schema
 
 			End While
 
+			Finally
 			dr.Close()
+			End Try
 
 			mbolIsSchemaLoaded = True
 			mbolIsSchemaCurrent = True
