@@ -56,6 +56,9 @@ Public Class StartTests
         StringAssert.Contains("RedCross      3  02. Naming - Object names should not contain spaces" & nl & "           Order Notes  Table [Order Notes] has a space in its name" & nl, m_output)
         StringAssert.Contains("RedCross      1  03. Naming - Object names should not be reserved words" & nl & "             This rule is disabled in the unregistered version of SQL Auditor." & nl, m_output)
         StringAssert.Contains("GreenTick     0  39. Collation - The database collation should match the server collation", m_output)
+        StringAssert.Contains("RedCross      9  10. Columns - Character columns that allow nulls should not hold empty strings" & nl & "           CustomerDemographicsHistoryArchive  Column [Description] allows empty strings" & nl, m_output)
+        StringAssert.Contains("Index [CompanyName] does not start with any of these prefixes [IX]", m_output)
+        StringAssert.DoesNotContain("Index [IX_Customers_rowguid] does not start", m_output)
         StringAssert.Contains("EXEC sp_rename 'Order Notes', 'OrderNotes'", m_scripts)
         StringAssert.DoesNotContain("03. Naming", m_scripts)
     End Sub
@@ -88,9 +91,10 @@ Public Class StartTests
         Dim folder As String = Path.Combine(m_folder, "set")
         Directory.CreateDirectory(folder)
         Dim output As String = Nothing
-        Assert.AreEqual(0, Run(folder, output, "/set:DatabaseCollation=Latin1_General_BIN"))
+        Assert.AreEqual(0, Run(folder, output, "/set:DatabaseCollation=Latin1_General_BIN", "/set:RuleColumnConsistentPrimaryKey_IsDefaultSuffix=False", "/set:RuleColumnConsistentPrimaryKey_OtherSuffix=Key"))
         Assert.AreEqual(0, Run(folder, output))
         StringAssert.Contains("RedCross     11  40. Collation - The database collation should match the collation defined in Tools>Options", output)
+        StringAssert.Contains("Orders  Column [OrdersKey] does not exist.", output)
     End Sub
 
     <Test()> _
