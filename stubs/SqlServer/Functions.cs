@@ -3,7 +3,9 @@
  * SQLite functions. They answer for the session whose statement is running on this thread.
  */
 using System;
+using System.Collections.Generic;
 using System.Text;
+using System.Text.RegularExpressions;
 using Mono.Data.Sqlite;
 
 namespace SqlServerStandIn
@@ -137,6 +139,48 @@ namespace SqlServerStandIn
                 int start = args.Length > 2 && !(args[2] is DBNull) ? Math.Max(1, Convert.ToInt32(args[2])) : 1;
                 if (start > text.Length) return 0;
                 return text.IndexOf(find, start - 1, StringComparison.OrdinalIgnoreCase) + 1;
+            }
+        }
+
+        /// <summary>
+        /// value LIKE pattern as T-SQL reads it, case-insensitive: % and _ are wildcards and [...]
+        /// a set of characters ([^...] the others), so [%] stands for a percent sign itself.
+        /// </summary>
+        [SqliteFunction(Name = "LIKE", Arguments = 2, FuncType = FunctionType.Scalar)]
+        public class Like : SqliteFunction
+        {
+            private static readonly Dictionary<string, Regex> Patterns = new Dictionary<string, Regex>();
+
+            public override object Invoke(object[] args)
+            {
+                if (args[0] is DBNull || args[1] is DBNull) return DBNull.Value;
+                string pattern = Convert.ToString(args[0]);
+                Regex regex;
+                lock (Patterns)
+                    if (!Patterns.TryGetValue(pattern, out regex)) Patterns[pattern] = regex = ToRegex(pattern);
+                return regex.IsMatch(Convert.ToString(args[1])) ? 1 : 0;
+            }
+
+            private static Regex ToRegex(string pattern)
+            {
+                StringBuilder regex = new StringBuilder("^");
+                for (int i = 0; i < pattern.Length; i++)
+                {
+                    char c = pattern[i];
+                    int close = c == '[' && i + 2 <= pattern.Length ? pattern.IndexOf(']', i + 2) : -1;
+                    if (c == '%') regex.Append(".*");
+                    else if (c == '_') regex.Append('.');
+                    else if (close > 0)
+                    {
+                        regex.Append('[');
+                        for (int k = i + 1; k < close; k++)
+                            regex.Append(k == i + 1 && pattern[k] == '^' ? "^" : pattern[k] == '-' ? "-" : Regex.Escape(pattern[k].ToString()));
+                        regex.Append(']');
+                        i = close;
+                    }
+                    else regex.Append(Regex.Escape(c.ToString()));
+                }
+                return new Regex(regex.Append('$').ToString(), RegexOptions.IgnoreCase | RegexOptions.Singleline);
             }
         }
 
