@@ -91,10 +91,11 @@ Public Class StartTests
         Dim folder As String = Path.Combine(m_folder, "set")
         Directory.CreateDirectory(folder)
         Dim output As String = Nothing
-        Assert.AreEqual(0, Run(folder, output, "/set:DatabaseCollation=Latin1_General_BIN", "/set:RuleColumnConsistentPrimaryKey_IsDefaultSuffix=False", "/set:RuleColumnConsistentPrimaryKey_OtherSuffix=Key"))
+        Assert.AreEqual(0, Run(folder, output, "/set:DatabaseCollation=Latin1_General_BIN", "/set:RuleColumnConsistentPrimaryKey_IsDefaultSuffix=False", "/set:RuleColumnConsistentPrimaryKey_OtherSuffix=Key", "/set:RuleCheckInvalidCharactersInData_InvalidCharacterString=%"))
         Assert.AreEqual(0, Run(folder, output))
         StringAssert.Contains("RedCross     11  40. Collation - The database collation should match the collation defined in Tools>Options", output)
         StringAssert.Contains("Orders  Column [OrdersKey] does not exist.", output)
+        StringAssert.Contains("GreenTick     0  34. Data - Text should not hold invalid characters", output)
     End Sub
 
     <Test()> _
