@@ -41,7 +41,7 @@ Public Class RefreshSchemaProcess
         Dim login As String() = SqlDmoLogin()
 
         MSSQL.HasCanceled = False
-        Dim schema As DataSet = New Z_1().BuildDataSet(login(0), WorkingDatabaseSettings.DatabaseName, login(1), login(2), login(3))
+        Dim schema As DataSet = New DataSetBuilder().BuildDataSet(login(0), WorkingDatabaseSettings.DatabaseName, login(1), login(2), login(3))
         If schema Is Nothing Then Throw New ApplicationException("The schema refresh was cancelled.")
 
         clsLocalDataHandling.SchemaSaveToAccessDatabase(schema)

@@ -9,7 +9,7 @@ Namespace ScribeBuilder
 Public Class DataSetBuilderTests
 
     Private Function Build() As DataSet
-        Return New Z_1().BuildDataSet("(local)", Configuration.SAMPLES_DB_NAME, "sa", "sa", String.Empty)
+        Return New DataSetBuilder().BuildDataSet("(local)", Configuration.SAMPLES_DB_NAME, "sa", "sa", String.Empty)
     End Function
 
     <Test()> _

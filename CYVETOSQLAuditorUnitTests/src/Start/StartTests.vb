@@ -204,7 +204,7 @@ Public Class StartTests
                 Do Until standIn.StandardOutput.ReadLine().Contains("listening")
                 Loop
                 WorkingDatabaseSettings.CnnString = "Data Source=127.0.0.1,14330;Initial Catalog=SQLAuditorNorthwind;User ID=sa;Password=sa"
-                Dim schema As DataSet = New TELVIRIX.Scribe.Builder.Z_1().BuildDataSet("127.0.0.1,14330", Configuration.SAMPLES_DB_NAME, "sa", "sa", String.Empty)
+                Dim schema As DataSet = New TELVIRIX.Scribe.Builder.DataSetBuilder().BuildDataSet("127.0.0.1,14330", Configuration.SAMPLES_DB_NAME, "sa", "sa", String.Empty)
                 Assert.AreEqual("SQLDMOCompLvl_70", schema.Tables("Databases").Rows(0)("Version"))
 
                 WindowsUI.RefreshSchemaProcess.RefreshSchema()

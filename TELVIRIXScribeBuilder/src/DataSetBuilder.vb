@@ -10,7 +10,7 @@ Imports CYVETO.SQLAuditor.Common
 ''' SQL-DMO only to read the level, closes that connection and hands the dataset to MS_SQL_7 or
 ''' MS_SQL_2000. MSSQL.HasCanceled is polled between steps, and any cancel yields Nothing.
 ''' </summary>
-Public Class Z_1
+Public Class DataSetBuilder
 
     ''' <summary>
     ''' Standard dataset builder for uses outside Scribe
