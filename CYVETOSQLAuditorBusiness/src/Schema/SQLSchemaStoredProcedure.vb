@@ -127,7 +127,7 @@ Namespace Schema
 
             Set(ByVal Value As String)
 
-                ' Issue 2071- Ensure string is trimmed and end with new line to avoid GO statement placed at end of line
+                ' Ensure string is trimmed and end with new line to avoid GO statement placed at end of line
                 mstrSQLScript = Value.Trim() & Environment.NewLine
 
             End Set
@@ -155,7 +155,7 @@ Namespace Schema
 
         Protected Function UpdateSQLScript(ByVal pScriptType As SQLScriptType) As String
 
-            'Issue 3739 - 1) SQL Auditor should ignore database name2) SQL Auditor should ignore dbo & Prefix for stored procedures and tables 
+            '1) SQL Auditor should ignore database name 2) SQL Auditor should ignore dbo & Prefix for stored procedures and tables 
 
             Return ReplaceObjectName(DatabaseObjectType.Proc, mstrSQLScript, NameInSQLScript, mstrName)
 
@@ -163,7 +163,6 @@ Namespace Schema
 
         Public Overloads Function Script(ByVal scriptType As SQLScriptType) As String
             CheckSchemaLoaded()
-            'Issue 5525
             If NamingConventions.IsEmptyPrefixStoredProcedure Then
                 Return "-- You didn't enter any valid prefix for store procedure, the script cannot be generated."
             End If
@@ -179,7 +178,7 @@ Namespace Schema
                 Case SQLScriptType.Drop
 
 
-                    'Issue 3739 - SQL Auditor should ignore dbo & Prefix for stored procedures and tables 
+                    'SQL Auditor should ignore dbo & Prefix for stored procedures and tables 
                     strSQL.Append(Environment.NewLine & String.Format("DROP PROCEDURE [{0}].[{1}]", IIf(Owner = "", "dbo", Owner), mstrName) & Environment.NewLine)
 
             End Select
@@ -197,7 +196,6 @@ Namespace Schema
         ''' </summary>
         Public Overloads Function Script(ByVal scriptType As SQLScriptType, ByVal strOwner As String) As String
             CheckSchemaLoaded()
-            'Issue 5525
             If NamingConventions.IsEmptyPrefixStoredProcedure Then
                 Return "-- You didn't enter any valid prefix for store procedure, the script cannot be generated."
             End If
@@ -215,7 +213,7 @@ Namespace Schema
                 Case SQLScriptType.Drop
 
 
-                    'Issue 3739 - SQL Auditor should ignore dbo & Prefix for stored procedures and tables 
+                    'SQL Auditor should ignore dbo & Prefix for stored procedures and tables 
                     strSQL.Append(Environment.NewLine & String.Format("DROP PROCEDURE [{0}].[{1}]", IIf(Owner = "", "dbo", Owner), mstrName) & Environment.NewLine)
 
             End Select

@@ -145,7 +145,7 @@ Namespace Schema
         End Property
         Public WriteOnly Property SQLScript() As String
             Set(ByVal Value As String)
-                ' Issue 2071- Ensure string is trimmed and end with new line to avoid GO statement placed at end of line
+                ' Ensure string is trimmed and end with new line to avoid GO statement placed at end of line
                 mstrSQLScript = Value.Trim() & Environment.NewLine
             End Set
         End Property
