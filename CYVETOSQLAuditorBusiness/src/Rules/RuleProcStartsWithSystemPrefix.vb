@@ -45,24 +45,13 @@ Namespace Rules
         ''' With "sp_,xp_", the name "SP_GetUser" is lower-cased to "sp_getuser" and matches "sp_".
         ''' </summary>
         Private Function IsUserSPWithSystemSPPrefix(ByVal UserSPName As String) As Boolean
-            Dim InexcludedSPPrefix As String = systemPrefixString
-
-            If InexcludedSPPrefix.Trim = String.Empty Then
-                Return False
-            End If
-
-            UserSPName = UserSPName.Trim.ToLower
-            Dim arrExcludePrefix() As String = InexcludedSPPrefix.Split(","c)
-            Dim prefixValue As String
-            For Each prefixValue In arrExcludePrefix
-                prefixValue = prefixValue.Trim
-                If prefixValue <> String.Empty AndAlso UserSPName.StartsWith(prefixValue.ToLower) Then
-                    Return True
-                End If
-            Next
-            Return False
+            Return GetSystemPrefixLength(UserSPName) > 0
         End Function
 
+        ''' <summary>
+        ''' The length of the first prefix of systemPrefixString that the trimmed name starts with,
+        ''' ignoring case, or 0 when none does (an empty list matches nothing).
+        ''' </summary>
         Private Function GetSystemPrefixLength(ByVal UserSPName As String) As Integer
             For Each prefixValue As String In systemPrefixString.Split(","c)
                 prefixValue = prefixValue.Trim
