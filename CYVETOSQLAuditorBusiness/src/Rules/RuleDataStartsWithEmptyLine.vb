@@ -132,6 +132,9 @@ Namespace Rules
 
             Else
                 For Each oRow As DataRow In oDT.Rows
+                    ' Names are written inside brackets, so each ] in them is doubled.
+                    Dim tableName As String = oRow.Item("TableName").ToString().Replace("]", "]]")
+                    Dim columnName As String = oRow.Item("ColumnName").ToString().Replace("]", "]]")
 
                     'updating the script
                     sqlBuilder.AppendPrintStatement("Updating column [" & oRow.Item("ColumnName").ToString() & "] in table [" & oRow.Item("TableName").ToString() & "]")
@@ -142,9 +145,9 @@ Namespace Rules
                     ' value is kept whole: CR LF "abc" becomes "abc". The WHERE clause repeats the
                     ' report's test, so only matching rows change. The table is named without its
                     ' owner.
-                    sqlBuilder.Append("UPDATE [" & oRow.Item("TableName").ToString().Replace("]", "]]") & "]" & _
-                      vbNewLine & vbTab & "SET [" & oRow.Item("ColumnName").ToString().Replace("]", "]]") & "] = " & "SUBSTRING([" + oRow.Item("ColumnName").ToString().Replace("]", "]]") & "], 3, DATALENGTH([" & oRow.Item("ColumnName").ToString().Replace("]", "]]") & "]))" & _
-                       System.Environment.NewLine & "WHERE CHARINDEX(char(13),[" & oRow.Item("ColumnName").ToString().Replace("]", "]]") & "],1) = 1 AND CHARINDEX(char(10),[" & oRow.Item("ColumnName").ToString().Replace("]", "]]") & "],1) = 2")
+                    sqlBuilder.Append("UPDATE [" & tableName & "]" & _
+                      vbNewLine & vbTab & "SET [" & columnName & "] = " & "SUBSTRING([" + columnName & "], 3, DATALENGTH([" & columnName & "]))" & _
+                       System.Environment.NewLine & "WHERE CHARINDEX(char(13),[" & columnName & "],1) = 1 AND CHARINDEX(char(10),[" & columnName & "],1) = 2")
 
                     sqlBuilder.AppendNewLine()
                 Next

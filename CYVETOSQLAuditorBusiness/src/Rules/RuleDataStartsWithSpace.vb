@@ -130,6 +130,9 @@ Namespace Rules
                 sqlBuilder.AppendComment("No columns were found that need to be changed.")
             Else
                 For Each oRow As DataRow In oDT.Rows
+                    ' Names are written inside brackets, so each ] in them is doubled.
+                    Dim tableName As String = oRow.Item("TableName").ToString().Replace("]", "]]")
+                    Dim columnName As String = oRow.Item("ColumnName").ToString().Replace("]", "]]")
 
                     'updating the script
                     sqlBuilder.AppendPrintStatement("Updating column [" & oRow.Item("ColumnName").ToString() & "] in table [" & oRow.Item("TableName").ToString() & "]")
@@ -140,23 +143,23 @@ Namespace Rules
                     ' branch as well.
                     If oRow.Item("DataType").ToString() = "text" Or oRow.Item("DataType").ToString() = "ntext" Then
 
-                        sqlBuilder.Append("UPDATE [" & oRow.Item("TableName").ToString().Replace("]", "]]") & "]" & _
+                        sqlBuilder.Append("UPDATE [" & tableName & "]" & _
                             System.Environment.NewLine & _
-                            vbTab & "SET [" & oRow.Item("ColumnName").ToString().Replace("]", "]]") & "] = " & "SUBSTRING([" + oRow.Item("ColumnName").ToString().Replace("]", "]]") & "], 2, DATALENGTH([" & oRow.Item("ColumnName").ToString().Replace("]", "]]") & "]))" & _
+                            vbTab & "SET [" & columnName & "] = " & "SUBSTRING([" + columnName & "], 2, DATALENGTH([" & columnName & "]))" & _
                                 System.Environment.NewLine & _
-                            "WHERE CHARINDEX(char(32),[" & oRow.Item("ColumnName").ToString().Replace("]", "]]") & "],1) = 1" & _
+                            "WHERE CHARINDEX(char(32),[" & columnName & "],1) = 1" & _
                                 System.Environment.NewLine & _
-                            "AND DATALENGTH([" & oRow.Item("ColumnName").ToString().Replace("]", "]]") & "]) > 0 ")
+                            "AND DATALENGTH([" & columnName & "]) > 0 ")
                     Else
                         ' For the other types LTRIM removes all leading spaces in one pass: "
                         ' abc" becomes "abc".
-                        sqlBuilder.Append("UPDATE [" & oRow.Item("TableName").ToString().Replace("]", "]]") & "]" & _
+                        sqlBuilder.Append("UPDATE [" & tableName & "]" & _
                             System.Environment.NewLine & _
-                            vbTab & "SET [" & oRow.Item("ColumnName").ToString().Replace("]", "]]") & "] = LTRIM([" + oRow.Item("ColumnName").ToString().Replace("]", "]]") & "])" & _
+                            vbTab & "SET [" & columnName & "] = LTRIM([" + columnName & "])" & _
                                 System.Environment.NewLine & _
-                            "WHERE CHARINDEX(char(32),[" & oRow.Item("ColumnName").ToString().Replace("]", "]]") & "],1) = 1" & _
+                            "WHERE CHARINDEX(char(32),[" & columnName & "],1) = 1" & _
                                 System.Environment.NewLine & _
-                            "AND DATALENGTH([" & oRow.Item("ColumnName").ToString().Replace("]", "]]") & "]) > 0 ")
+                            "AND DATALENGTH([" & columnName & "]) > 0 ")
                     End If
 
                     ' A blank line separates each column's statements.
