@@ -75,6 +75,7 @@ Partial Public Class RuleColumnConsistentPrimaryKey
                 InsertReportRow(defaultReportIDString, objRow.ObjectName, msg)
             End If
         Next
+        Return New ReportGenerateResult(numberOfTablesFound)
     End Function
 
     Public Overrides Function ScriptGenerate() As String

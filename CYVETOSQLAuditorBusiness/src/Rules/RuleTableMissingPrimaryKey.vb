@@ -23,6 +23,7 @@ Namespace Rules
 			Dim strSQL As String
 			Dim strSummary As String
 			Dim table As SQLSchemaTable
+			Dim count As Integer
 			For Each table In CYVETODatabase.Tables
 				' Starts as missing and is cleared by the first primary-key index, so the inner
 				' loop can stop at that point.
@@ -39,8 +40,10 @@ Namespace Rules
 					' literals stay intact; for example, O'Brien becomes O''Brien.
 					strSQL = "INSERT INTO tblReport (ObjectID, Name, CategoryID, Summary, RuleID) VALUES (" & table.ID & ",'" & table.Name.Replace("'", "''") & "'," & CategoryID.ToString() & ", '" & strSummary.Replace("'", "''") & "','" & strRuleID & "')"
 					clsLocalDataHandling.ModifyDataInAccessDB(strSQL, System.Data.CommandType.Text)
+					count += 1
 				End If
 			Next
+			Return New Common.ReportGenerateResult(count)
 		End Function
 
 		Public Overrides ReadOnly Property CanGenerateScript() As Boolean
