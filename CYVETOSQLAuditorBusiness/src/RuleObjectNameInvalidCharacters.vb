@@ -118,8 +118,8 @@ Partial Public Class RuleObjectNameInvalidCharacters
             ' The sp_depends call is written commented out, so running the script does not execute
             ' it, but it shows how to list the object's dependents before renaming.
             script.AppendLine(String.Format("--EXEC sp_depends '{0}'", oldName))
-            script.AppendLine(String.Format("EXEC sp_rename '{0}', '{1}'", oldName, _
-                                       newName))
+            script.AppendLine(String.Format("EXEC sp_rename '{0}', '{1}'", oldName.Replace("'", "''"), _
+                                       newName.Replace("'", "''")))
         Else
             script.AppendPrintStatement(String.Format("There is already a {0} named [{1}], " & _
                          "please rename [{2}] manually.", (enumObject).ToString, newName, oldName))

@@ -171,7 +171,7 @@ Namespace Rules
 								' The sp_depends call is emitted commented out, for a manual
 								' dependency check before the rename.
 								script.AppendLine(String.Format("--EXEC sp_depends '[{0}].[{1}]'", row(0).ObjectName, row(0).Name))
-								script.AppendLine(String.Format("EXEC sp_rename N'[{0}].[{1}]', N'{2}', 'Column'", row(0).ObjectName, row(0).Name, column.Name.Replace("'", "''")))
+								script.AppendLine(String.Format("EXEC sp_rename N'[{0}].[{1}]', N'{2}', 'Column'", row(0).ObjectName.Replace("'", "''"), row(0).Name.Replace("'", "''"), column.Name.Replace("'", "''")))
 								script.AppendLine("GO")
 							Else
 								script.AppendPrintStatement(String.Format("You skipped this renaming."))

@@ -73,6 +73,13 @@ Public Class RuleCollectionTests
     End Sub
 
     <Test()> _
+    Public Sub RenameScriptDoublesAQuoteInTheName()
+        CacheOneTable("Customer's Notes")
+        Dim rule As SQLAuditorRuleBase = basCYVETOGeneral.gRuleCollection.Item(ERuleID.RuleObjectNameInvalidCharacters.ToString())
+        StringAssert.Contains("EXEC sp_rename 'Customer''s Notes', 'CustomersNotes'", rule.ScriptGenerate())
+    End Sub
+
+    <Test()> _
     Public Sub VoteKeepsTheCountersInStepWithTheStoredVote()
         Dim rule As SQLAuditorRuleBase = basCYVETOGeneral.gRuleCollection.Item(ERuleID.RuleTableMissingPrimaryKey.ToString())
         rule.Vote(7, ERuleAgreement.Agree)
