@@ -361,9 +361,9 @@ CREATE VIEW [qryScriptRuleDbCollationVsServerCollation] AS SELECT d.DatabaseName
 
 CREATE VIEW [qryScriptRuleObjectNameHasSpace] AS SELECT Name, ObjectName AS ObjectType, Summary, ParentName AS TableName FROM tblReport WHERE RuleID = 'RuleObjectNameHasSpace';
 
-CREATE VIEW [qryScriptRuleDataStartsWithEmptyLine] AS SELECT ParentName AS TableName, ObjectName AS ColumnName, Summary FROM tblReport WHERE RuleID = 'RuleDataStartsWithEmptyLine';
+CREATE VIEW [qryScriptRuleDataStartsWithEmptyLine] AS SELECT COALESCE(t.Owner, 'dbo') AS OwnerName, p.ParentName AS TableName, p.ObjectName AS ColumnName, p.Summary FROM tblReport p LEFT JOIN schemaTables t ON t.ID = p.ObjectID WHERE p.RuleID = 'RuleDataStartsWithEmptyLine';
 
-CREATE VIEW [qryScriptRuleDataStartsWithSpace] AS SELECT p.ParentName AS TableName, p.ObjectName AS ColumnName, p.Summary, c.Datatype AS DataType FROM tblReport p LEFT JOIN schemaColumns c ON c.ObjectName = p.ParentName AND c.Name = p.ObjectName WHERE p.RuleID = 'RuleDataStartsWithSpace';
+CREATE VIEW [qryScriptRuleDataStartsWithSpace] AS SELECT COALESCE(t.Owner, 'dbo') AS OwnerName, p.ParentName AS TableName, p.ObjectName AS ColumnName, p.Summary, c.Datatype AS DataType FROM tblReport p LEFT JOIN schemaTables t ON t.ID = p.ObjectID LEFT JOIN schemaColumns c ON c.ObjectName = p.ParentName AND c.Name = p.ObjectName WHERE p.RuleID = 'RuleDataStartsWithSpace';
 
 CREATE VIEW [qryScriptRuleRowguidColumnHasIndex] AS SELECT DISTINCT i.ObjectName AS TableName, i.ColumnName AS ColumnName, i.Name AS IndexName FROM schemaIndexes i INNER JOIN schemaColumns c ON c.ObjectName = i.ObjectName AND c.ObjectOwner = i.ObjectOwner AND c.Name = i.ColumnName WHERE c.Is_RowGUID AND i.ObjectType = 'Table' ORDER BY i.ObjectName;
 

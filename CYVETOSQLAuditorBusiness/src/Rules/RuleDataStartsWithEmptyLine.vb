@@ -133,6 +133,7 @@ Namespace Rules
             Else
                 For Each oRow As DataRow In oDT.Rows
                     ' Names are written inside brackets, so each ] in them is doubled.
+                    Dim ownerName As String = oRow.Item("OwnerName").ToString().Replace("]", "]]")
                     Dim tableName As String = oRow.Item("TableName").ToString().Replace("]", "]]")
                     Dim columnName As String = oRow.Item("ColumnName").ToString().Replace("]", "]]")
 
@@ -143,9 +144,8 @@ Namespace Rules
                     ' SUBSTRING starting at position 3 drops the CR and LF. DATALENGTH counts
                     ' bytes, which is never less than the character count, so the rest of the
                     ' value is kept whole: CR LF "abc" becomes "abc". The WHERE clause repeats the
-                    ' report's test, so only matching rows change. The table is named without its
-                    ' owner.
-                    sqlBuilder.Append("UPDATE [" & tableName & "]" & _
+                    ' report's test, so only matching rows change.
+                    sqlBuilder.Append("UPDATE [" & ownerName & "].[" & tableName & "]" & _
                       vbNewLine & vbTab & "SET [" & columnName & "] = " & "SUBSTRING([" + columnName & "], 3, DATALENGTH([" & columnName & "]))" & _
                        System.Environment.NewLine & "WHERE CHARINDEX(char(13),[" & columnName & "],1) = 1 AND CHARINDEX(char(10),[" & columnName & "],1) = 2")
 

@@ -131,6 +131,7 @@ Namespace Rules
             Else
                 For Each oRow As DataRow In oDT.Rows
                     ' Names are written inside brackets, so each ] in them is doubled.
+                    Dim ownerName As String = oRow.Item("OwnerName").ToString().Replace("]", "]]")
                     Dim tableName As String = oRow.Item("TableName").ToString().Replace("]", "]]")
                     Dim columnName As String = oRow.Item("ColumnName").ToString().Replace("]", "]]")
 
@@ -143,7 +144,7 @@ Namespace Rules
                     ' branch as well.
                     If oRow.Item("DataType").ToString() = "text" Or oRow.Item("DataType").ToString() = "ntext" Then
 
-                        sqlBuilder.Append("UPDATE [" & tableName & "]" & _
+                        sqlBuilder.Append("UPDATE [" & ownerName & "].[" & tableName & "]" & _
                             System.Environment.NewLine & _
                             vbTab & "SET [" & columnName & "] = " & "SUBSTRING([" + columnName & "], 2, DATALENGTH([" & columnName & "]))" & _
                                 System.Environment.NewLine & _
@@ -153,7 +154,7 @@ Namespace Rules
                     Else
                         ' For the other types LTRIM removes all leading spaces in one pass: "
                         ' abc" becomes "abc".
-                        sqlBuilder.Append("UPDATE [" & tableName & "]" & _
+                        sqlBuilder.Append("UPDATE [" & ownerName & "].[" & tableName & "]" & _
                             System.Environment.NewLine & _
                             vbTab & "SET [" & columnName & "] = LTRIM([" + columnName & "])" & _
                                 System.Environment.NewLine & _

@@ -60,6 +60,8 @@ Public Class StartTests
         StringAssert.Contains("Index [CompanyName] does not start with any of these prefixes [IX]", m_output)
         StringAssert.DoesNotContain("Index [IX_Customers_rowguid] does not start", m_output)
         StringAssert.Contains("EXEC sp_rename 'Order Notes', 'OrderNotes'", m_scripts)
+        StringAssert.IsMatch("UPDATE \[dbo\]\.\[Customers\]\s+SET \[CompanyName\] = LTRIM", m_scripts)
+        StringAssert.IsMatch("UPDATE \[dbo\]\.\[Customers\]\s+SET \[ContactName\] = SUBSTRING", m_scripts)
         StringAssert.DoesNotContain("03. Naming", m_scripts)
     End Sub
 
