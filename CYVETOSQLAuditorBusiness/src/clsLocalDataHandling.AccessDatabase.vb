@@ -743,9 +743,10 @@ Partial Public Module clsLocalDataHandling
             Next
 
         Catch ex As System.Data.OleDb.OleDbException
-            ' Only OleDbException is caught, and it is written to the console without being
-            ' rethrown; other exceptions propagate after the Finally.
+            ' An OleDbException is written to the console and rethrown, so the caller does not
+            ' take a partly written cache for a saved one; other exceptions propagate unchanged.
             Console.WriteLine(ex.ToString)
+            Throw
 
         Finally
             If cnnWorkDB.State = ConnectionState.Open Then cnnWorkDB.Close()
