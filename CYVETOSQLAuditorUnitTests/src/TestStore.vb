@@ -55,6 +55,18 @@ Public Module TestStore
         End Using
     End Function
 
+    ''' <summary>
+    ''' Makes the store's cache hold the current sample database with one table, with no index and
+    ''' one column of the given type, and loads that cache as the program's schema.
+    ''' </summary>
+    Public Sub CacheOneTable(ByVal connectionString As String, ByVal tableName As String, ByVal columnName As String, ByVal datatype As String, ByVal length As Integer)
+        Scalar(connectionString, "INSERT INTO schemaServer (ServerName, Collation) VALUES ('SQLAUDITOR', 'SQL_Latin1_General_CP1_CI_AS')")
+        Scalar(connectionString, "INSERT INTO schemaDatabases (DatabaseServer, DatabaseName, Version, Collation, DatabaseCurrent) VALUES ('SQLAUDITOR', 'SQLAuditorNorthwind', '80', 'SQL_Latin1_General_CP1_CI_AS', True)")
+        Scalar(connectionString, "INSERT INTO schemaTables (Name, Owner, CreateDate, DataSpaceUsed, Rows, ID) VALUES ('" & tableName.Replace("'", "''") & "', 'dbo', '2006-01-02', 8, 4, 99)")
+        Scalar(connectionString, "INSERT INTO schemaColumns (ObjectName, ObjectOwner, ObjectType, Name, [Key], Datatype, Length, [Precision], Scale, Allow_Nulls, Default_Object, [Identity], Identity_Seed, Identity_Increment, Is_RowGUID) VALUES ('" & tableName.Replace("'", "''") & "', 'dbo', 'Table', '" & columnName & "', False, '" & datatype & "', " & length & ", 0, 0, True, False, False, 0, 0, False)")
+        SQLServerCurr = New Schema.SQLSchemaServer(connectionString)
+    End Sub
+
     ''' <summary>Removes a test's store and points the program back at the run's store and the sample database.</summary>
     Public Sub Remove(ByVal connectionString As String)
         Directory.Delete(Path.GetDirectoryName(JetStandIn.JetStore.DataFile(connectionString)), True)

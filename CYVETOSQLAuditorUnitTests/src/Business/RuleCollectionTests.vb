@@ -54,18 +54,9 @@ Public Class RuleCollectionTests
         StringAssert.StartsWith("/*", script)
     End Sub
 
-    ''' <summary>Makes the store's cache hold a current database with one table, with no index and one column.</summary>
-    Private Sub CacheOneTable(ByVal tableName As String)
-        Scalar("INSERT INTO schemaServer (ServerName, Collation) VALUES ('SQLAUDITOR', 'SQL_Latin1_General_CP1_CI_AS')")
-        Scalar("INSERT INTO schemaDatabases (DatabaseServer, DatabaseName, Version, Collation, DatabaseCurrent) VALUES ('SQLAUDITOR', 'SQLAuditorNorthwind', '80', 'SQL_Latin1_General_CP1_CI_AS', True)")
-        Scalar("INSERT INTO schemaTables (Name, Owner, CreateDate, DataSpaceUsed, Rows, ID) VALUES ('" & tableName.Replace("'", "''") & "', 'dbo', '2006-01-02', 8, 4, 79)")
-        Scalar("INSERT INTO schemaColumns (ObjectName, ObjectOwner, ObjectType, Name, [Key], Datatype, Length, [Precision], Scale, Allow_Nulls, Default_Object, [Identity], Identity_Seed, Identity_Increment, Is_RowGUID) VALUES ('" & tableName.Replace("'", "''") & "', 'dbo', 'Table', 'Note', False, 'varchar', 50, 0, 0, True, False, False, 0, 0, False)")
-        basCYVETOGeneral.SQLServerCurr = New Schema.SQLSchemaServer(m_store)
-    End Sub
-
     <Test()> _
     Public Sub ReportGenerateReturnsTheNumberOfRowsItReports()
-        CacheOneTable("Notes")
+        TestStore.CacheOneTable(m_store, "Notes", "Note", "varchar", 50)
         For Each ruleID As ERuleID In New ERuleID() {ERuleID.RuleTableMissingPrimaryKey, ERuleID.RuleColumnConsistentPrimaryKey}
             Dim rule As SQLAuditorRuleBase = basCYVETOGeneral.gRuleCollection.Item(ruleID.ToString())
             Assert.AreEqual(1, rule.ReportGenerate().RecordsAffected, rule.RuleID)
@@ -74,7 +65,7 @@ Public Class RuleCollectionTests
 
     <Test()> _
     Public Sub RenameScriptDoublesAQuoteInTheName()
-        CacheOneTable("Customer's Notes")
+        TestStore.CacheOneTable(m_store, "Customer's Notes", "Note", "varchar", 50)
         Dim rule As SQLAuditorRuleBase = basCYVETOGeneral.gRuleCollection.Item(ERuleID.RuleObjectNameInvalidCharacters.ToString())
         StringAssert.Contains("EXEC sp_rename 'Customer''s Notes', 'CustomersNotes'", rule.ScriptGenerate())
     End Sub

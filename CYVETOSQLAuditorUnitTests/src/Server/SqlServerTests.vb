@@ -42,13 +42,9 @@ Public Class SqlServerTests
 
     <Test()> _
     Public Sub TableMissingFromTheServerStopsTheRuleAsAnOutOfDateSchema()
-        TestStore.Scalar(m_store, "INSERT INTO schemaServer (ServerName, Collation) VALUES ('SQLAUDITOR', 'SQL_Latin1_General_CP1_CI_AS')")
-        TestStore.Scalar(m_store, "INSERT INTO schemaDatabases (DatabaseServer, DatabaseName, Version, Collation, DatabaseCurrent) VALUES ('SQLAUDITOR', 'SQLAuditorNorthwind', '80', 'SQL_Latin1_General_CP1_CI_AS', True)")
-        TestStore.Scalar(m_store, "INSERT INTO schemaTables (Name, Owner, CreateDate, DataSpaceUsed, Rows, ID) VALUES ('Gone', 'dbo', '2006-01-02', 8, 4, 99)")
-        TestStore.Scalar(m_store, "INSERT INTO schemaColumns (ObjectName, ObjectOwner, ObjectType, Name, [Key], Datatype, Length, [Precision], Scale, Allow_Nulls, Default_Object, [Identity], Identity_Seed, Identity_Increment, Is_RowGUID) VALUES ('Gone', 'dbo', 'Table', 'Born', False, 'datetime', 8, 0, 0, True, False, False, 0, 0, False)")
+        TestStore.CacheOneTable(m_store, "Gone", "Born", "datetime", 8)
         TestStore.Scalar(m_store, "UPDATE tblRule SET HasToBeProcessed = (RuleID = 'RuleDatatypeDatetimeToSmalldatetime')")
         basCYVETOGeneral.gRuleCollection = New SQLAuditorRuleCollection
-        basCYVETOGeneral.SQLServerCurr = New SQLSchemaServer(m_store)
 
         Assert.IsTrue(New RulesEngine().ProcessRules())
 
